@@ -24,7 +24,20 @@ Module BMSFunctions
     Public Declare Function timeGetTime Lib "winmm.dll" () As Long
 
     Public Sub InitialiseSettings()
-
+        ' The INI file lives beside the program; the start values below are set nowhere else.
+        configfile = Application.StartupPath & "\BMS.ini"
+        exceloutput = False
+        calmode = datacollect
+        DefaultSerialNumber = My.Settings.DefaultSerialNumber
+        LastSerialNumber = My.Settings.LastSerialNumber
+        Manuf(1) = My.Settings.Manufact1
+        Manuf(2) = My.Settings.Manufact2
+        Manuf(3) = My.Settings.Manufact3
+        Manuf(4) = My.Settings.Manufact4
+        Manuf(5) = My.Settings.Manufact5
+        LoggingPackets = False
+        samples = samplemax
+        SampleRate = 1000
     End Sub
 
     ''' <summary>
@@ -62,7 +75,7 @@ Module BMSFunctions
                     .FileName = "BMSLicense.enc"
                 End With
                 If MainForm.OpenFileDialogSystem.ShowDialog = Windows.Forms.DialogResult.OK Then
-                    AppDataFolder = PathOnly(MainForm.OpenFileDialogSystem.FileName)
+                    AppDataFolder = PathOnly(MainForm.OpenFileDialogSystem.FileName) + "\"
                     AppDataFolderOK = True
                     ReportStatus("CommonDataFolder found:" & AppDataFolder)
                 Else
@@ -224,7 +237,7 @@ Module BMSFunctions
 
             'Load stored object positions and settings and other app properties
             forcecalfactor = Val(GetFromINI("Sampling and Calibration", "forcecalfactor", "0.01", configfile))
-            dispcalfactor = Val(GetFromINI("Sampling and Calibration", "dispcalfactor ", "0.06", configfile))
+            dispcalfactor = Val(GetFromINI("Sampling and Calibration", "dispcalfactor", "0.06", configfile))
             loadcell1 = Val(GetFromINI("Sampling and Calibration", "loadcell1", "1.00", configfile))
             loadcell2 = Val(GetFromINI("Sampling and Calibration", "loadcell2", "1.00", configfile))
             loadcell3 = Val(GetFromINI("Sampling and Calibration", "loadcell3", "1.00", configfile))
@@ -261,7 +274,7 @@ Module BMSFunctions
             oversoundfile = GetFromINI("Options", "oversoundfile", "over.wav", configfile)
             undersoundfile = GetFromINI("Options", "undersoundfile", "under.wav", configfile)
 
-            Dim playsound = GetFromINI("Options", "playsound", "False", configfile)
+            audiotrue = TrueFalseFromText(GetFromINI("Options", "playsound", "False", configfile))
             targetscore = Val(GetFromINI("Options", "targetscore", "2.0", configfile))
             feedbackvariable = GetFromINI("Options", "feedbackvariable", "Peak Velocity", configfile)
             intertrialdelay = Val(GetFromINI("Options", "intertrialdelay", "5.0", configfile))
@@ -1404,8 +1417,79 @@ MCCexit:
 
     End Sub
 
+    ''' <summary>
+    ''' Finds the phase points (in seconds) of a jump and the trial's results. Flight is where force
+    ''' is below forcethreshold; the movement starts where force first falls forcethreshold below
+    ''' body weight; the concentric phase starts at the lowest point (velocity back to zero). The
+    ''' rep values go to index reps + 1, the slot CalculateTrainingData fills next.
+    ''' </summary>
     Public Sub CalculateTrainingVariables()
+        Dim i As Integer
+        Dim bodyweight As Single = weight * 9.807
+        Dim ecc As Integer = 0
+        Dim con As Integer = 0
+        Dim toff As Integer = SampleCount - 1
+        Dim landindex As Integer = SampleCount - 1
+        Dim minforceindex As Integer = 0
 
+        If SampleCount < 2 Then Exit Sub
+        For i = 1 To SampleCount - 1
+            If force(i) < forcethreshold Then
+                toff = i
+                Exit For
+            End If
+        Next
+        For i = toff To SampleCount - 1
+            If force(i) >= forcethreshold Then
+                landindex = i
+                Exit For
+            End If
+        Next
+        For i = 0 To toff
+            If force(i) < bodyweight - forcethreshold Then
+                ecc = i
+                Exit For
+            End If
+        Next
+        con = ecc
+        For i = ecc To toff
+            If velocity(i) < velocity(con) Then con = i
+        Next
+        For i = con To toff
+            If velocity(i) >= 0 Then Exit For
+        Next
+        con = Min(i, toff)
+        minforceindex = ecc
+        For i = ecc To con
+            If force(i) < force(minforceindex) Then minforceindex = i
+        Next
+
+        starteccentric = ecc / SampleRate
+        startconcentric = con / SampleRate
+        takeoff = toff / SampleRate
+        landing = landindex / SampleRate
+
+        maxdis = displacement.Take(SampleCount).Max()
+        mindis = displacement.Take(SampleCount).Min()
+        peakvel = velocity.Take(SampleCount).Max()
+        minvel = velocity.Take(SampleCount).Min()
+        peakforce = force.Take(SampleCount).Max()
+        peakpow = power.Take(SampleCount).Max()
+        peakforceleft = forceleft.Take(SampleCount).Max()
+        peakforceright = forceright.Take(SampleCount).Max()
+        minforceleft = forceleft.Skip(ecc).Take(toff - ecc + 1).Min()
+        minforceright = forceright.Skip(ecc).Take(toff - ecc + 1).Min()
+        avgeccRFD = If(con > minforceindex, (force(con) - force(minforceindex)) * SampleRate / (con - minforceindex), 0)
+        Dim peakconindex As Integer = con
+        For i = con To toff
+            If force(i) > force(peakconindex) Then peakconindex = i
+        Next
+        avgconRFD = If(peakconindex > con, (force(peakconindex) - force(con)) * SampleRate / (peakconindex - con), 0)
+        fltconratio = If(toff > ecc, (landindex - toff) / (toff - ecc), 0)
+
+        ConTm(reps + 1) = (toff - ecc) / SampleRate
+        WorkDone(reps + 1) = power.Skip(con).Take(toff - con).Sum() / SampleRate
+        MnPow(reps + 1) = If(toff > con, power.Skip(con).Take(toff - con).Average(), 0)
     End Sub
 
     ''' <summary>

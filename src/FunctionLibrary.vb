@@ -36,7 +36,19 @@ Module FunctionLibrary
         Return Left(fname, i - 2)
     End Function
 
+    ''' <summary>
+    ''' Sets USBLayer.USBPortName to the interface port: the open one while it is still listed,
+    ''' else the first listed ("" when none). On Unix only /dev/ttyUSB* and /dev/ttyACM* count;
+    ''' on Windows any COM port.
+    ''' </summary>
     Public Sub GetSerialPortNames()
+        Dim found As String = ""
+        For Each name As String In System.IO.Ports.SerialPort.GetPortNames()
+            If Not name.StartsWith("/dev/") OrElse name.StartsWith("/dev/ttyUSB") OrElse name.StartsWith("/dev/ttyACM") Then
+                If name = USBPortName Or found = "" Then found = name
+            End If
+        Next
+        USBPortName = found
     End Sub
 
     Public Sub WriteCalibrationLog()
