@@ -336,20 +336,20 @@ Namespace Steema.TeeChart
         ''' <summary>Renders the chart at Width × Height into a bitmap and puts it on the clipboard.</summary>
         Public Sub CopyToClipboard()
             Dim w = If(Width > 0, Width, Math.Max(1, chart.Width)), h = If(Height > 0, Height, Math.Max(1, chart.Height))
-            Using bmp As New Bitmap(w, h)
-                Using g = Graphics.FromImage(bmp)
-                    chart.Render(g, New Rectangle(0, 0, w, h))
-                End Using
-                If GrayScale Then
-                    Using g = Graphics.FromImage(bmp), attr As New ImageAttributes(), copy As New Bitmap(bmp)
-                        Dim l = {0.299F, 0.587F, 0.114F}
-                        attr.SetColorMatrix(New ColorMatrix({New Single() {l(0), l(0), l(0), 0, 0}, New Single() {l(1), l(1), l(1), 0, 0},
-                            New Single() {l(2), l(2), l(2), 0, 0}, New Single() {0, 0, 0, 1, 0}, New Single() {0, 0, 0, 0, 1}}))
-                        g.DrawImage(copy, New Rectangle(0, 0, w, h), 0, 0, w, h, GraphicsUnit.Pixel, attr)
-                    End Using
-                End If
-                Clipboard.SetImage(bmp)
+            ' Not disposed: Mono's clipboard keeps the image itself and reads it when it is pasted.
+            Dim bmp As New Bitmap(w, h)
+            Using g = Graphics.FromImage(bmp)
+                chart.Render(g, New Rectangle(0, 0, w, h))
             End Using
+            If GrayScale Then
+                Using g = Graphics.FromImage(bmp), attr As New ImageAttributes(), copy As New Bitmap(bmp)
+                    Dim l = {0.299F, 0.587F, 0.114F}
+                    attr.SetColorMatrix(New ColorMatrix({New Single() {l(0), l(0), l(0), 0, 0}, New Single() {l(1), l(1), l(1), 0, 0},
+                        New Single() {l(2), l(2), l(2), 0, 0}, New Single() {0, 0, 0, 1, 0}, New Single() {0, 0, 0, 0, 1}}))
+                    g.DrawImage(copy, New Rectangle(0, 0, w, h), 0, 0, w, h, GraphicsUnit.Pixel, attr)
+                End Using
+            End If
+            Clipboard.SetImage(bmp)
         End Sub
     End Class
 
