@@ -641,7 +641,7 @@ Module BMSFunctions
                 Else
                     velocity(i) = velocity(i - 1) + nextforce / SampleRate / weight + (prevforce - nextforce) / SampleRate / weight / 2
                 End If
-                If prevforce = nextforce Then
+                If prevforce = 0 And nextforce = 0 Then
                     velocity(i) = velocity(i - 1)
                 End If
                 If velocity(i) > velocity(i - 1) Then
@@ -674,7 +674,7 @@ Module BMSFunctions
                     Else
                         compvelocity(i) = compvelocity(i - 1) + nextforce / SampleRate / compweight + (prevforce - nextforce) / SampleRate / compweight / 2
                     End If
-                    If prevforce = nextforce Then
+                    If prevforce = 0 And nextforce = 0 Then
                         compvelocity(i) = compvelocity(i - 1)
                     End If
                     If compvelocity(i) > compvelocity(i - 1) Then
@@ -1418,10 +1418,11 @@ MCCexit:
     End Sub
 
     ''' <summary>
-    ''' Finds the phase points (in seconds) of a jump and the trial's results. Flight is where force
-    ''' is below forcethreshold; the movement starts where force first falls forcethreshold below
-    ''' body weight; the concentric phase starts at the lowest point (velocity back to zero). The
-    ''' rep values go to index reps + 1, the slot CalculateTrainingData fills next.
+    ''' Finds the phase points (in seconds) of a jump and the trial's results, taken over the contact
+    ''' before take-off (jump height over the flight). Flight is where the unsmoothed force is below
+    ''' forcethreshold; the movement starts where force first falls forcethreshold below body
+    ''' weight; the concentric phase starts at the lowest point (velocity back to zero). The rep
+    ''' values go to index reps + 1, the slot CalculateTrainingData fills next.
     ''' </summary>
     Public Sub CalculateTrainingVariables()
         Dim i As Integer
@@ -1434,13 +1435,13 @@ MCCexit:
 
         If SampleCount < 2 Then Exit Sub
         For i = 1 To SampleCount - 1
-            If force(i) < forcethreshold Then
+            If forceraw(i) < forcethreshold Then
                 toff = i
                 Exit For
             End If
         Next
         For i = toff To SampleCount - 1
-            If force(i) >= forcethreshold Then
+            If forceraw(i) >= forcethreshold Then
                 landindex = i
                 Exit For
             End If
@@ -1469,14 +1470,14 @@ MCCexit:
         takeoff = toff / SampleRate
         landing = landindex / SampleRate
 
-        maxdis = displacement.Take(SampleCount).Max()
-        mindis = displacement.Take(SampleCount).Min()
-        peakvel = velocity.Take(SampleCount).Max()
-        minvel = velocity.Take(SampleCount).Min()
-        peakforce = force.Take(SampleCount).Max()
-        peakpow = power.Take(SampleCount).Max()
-        peakforceleft = forceleft.Take(SampleCount).Max()
-        peakforceright = forceright.Take(SampleCount).Max()
+        maxdis = displacement.Skip(toff).Take(landindex - toff + 1).Max()
+        mindis = displacement.Take(toff + 1).Min()
+        peakvel = velocity.Take(toff + 1).Max()
+        minvel = velocity.Take(toff + 1).Min()
+        peakforce = force.Take(toff + 1).Max()
+        peakpow = power.Take(toff + 1).Max()
+        peakforceleft = forceleft.Take(toff + 1).Max()
+        peakforceright = forceright.Take(toff + 1).Max()
         minforceleft = forceleft.Skip(ecc).Take(toff - ecc + 1).Min()
         minforceright = forceright.Skip(ecc).Take(toff - ecc + 1).Min()
         avgeccRFD = If(con > minforceindex, (force(con) - force(minforceindex)) * SampleRate / (con - minforceindex), 0)

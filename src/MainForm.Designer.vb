@@ -81,6 +81,12 @@ Partial Class MainForm
         Me.CheckBoxShowBrake = New System.Windows.Forms.CheckBox()
         Me.LabelMessage = New System.Windows.Forms.Label()
         Me.LabelInterface = New System.Windows.Forms.Label()
+        Me.AreaEccentric = New Steema.TeeChart.Styles.Area()
+        Me.AreaUnloading = New Steema.TeeChart.Styles.Area()
+        Me.AreaYielding = New Steema.TeeChart.Styles.Area()
+        Me.AreaBraking = New Steema.TeeChart.Styles.Area()
+        Me.AreaConcentric = New Steema.TeeChart.Styles.Area()
+        Me.AreaFlight = New Steema.TeeChart.Styles.Area()
         Me.FastLineForce = New Steema.TeeChart.Styles.FastLine()
         Me.FastLineLeftForce = New Steema.TeeChart.Styles.FastLine()
         Me.FastLineRightForce = New Steema.TeeChart.Styles.FastLine()
@@ -90,12 +96,6 @@ Partial Class MainForm
         Me.FastLinePower = New Steema.TeeChart.Styles.FastLine()
         Me.FastLineCompLeftForce = New Steema.TeeChart.Styles.FastLine()
         Me.FastLineCompRightForce = New Steema.TeeChart.Styles.FastLine()
-        Me.AreaUnloading = New Steema.TeeChart.Styles.Area()
-        Me.AreaYielding = New Steema.TeeChart.Styles.Area()
-        Me.AreaBraking = New Steema.TeeChart.Styles.Area()
-        Me.AreaEccentric = New Steema.TeeChart.Styles.Area()
-        Me.AreaConcentric = New Steema.TeeChart.Styles.Area()
-        Me.AreaFlight = New Steema.TeeChart.Styles.Area()
         Me.USBConnectionTimer = New System.Windows.Forms.Timer(Me.components)
         Me.USB_Read_Delay = New System.Windows.Forms.Timer(Me.components)
         Me.USB_Read_Period = New System.Windows.Forms.Timer(Me.components)
@@ -218,6 +218,12 @@ Partial Class MainForm
         '
         'TChartBMS
         '
+        Me.TChartBMS.Series.Add(Me.AreaEccentric)
+        Me.TChartBMS.Series.Add(Me.AreaUnloading)
+        Me.TChartBMS.Series.Add(Me.AreaYielding)
+        Me.TChartBMS.Series.Add(Me.AreaBraking)
+        Me.TChartBMS.Series.Add(Me.AreaConcentric)
+        Me.TChartBMS.Series.Add(Me.AreaFlight)
         Me.TChartBMS.Series.Add(Me.FastLineForce)
         Me.TChartBMS.Series.Add(Me.FastLineLeftForce)
         Me.TChartBMS.Series.Add(Me.FastLineRightForce)
@@ -227,12 +233,6 @@ Partial Class MainForm
         Me.TChartBMS.Series.Add(Me.FastLinePower)
         Me.TChartBMS.Series.Add(Me.FastLineCompLeftForce)
         Me.TChartBMS.Series.Add(Me.FastLineCompRightForce)
-        Me.TChartBMS.Series.Add(Me.AreaUnloading)
-        Me.TChartBMS.Series.Add(Me.AreaYielding)
-        Me.TChartBMS.Series.Add(Me.AreaBraking)
-        Me.TChartBMS.Series.Add(Me.AreaEccentric)
-        Me.TChartBMS.Series.Add(Me.AreaConcentric)
-        Me.TChartBMS.Series.Add(Me.AreaFlight)
         Me.TChartBMS.Location = New System.Drawing.Point(6, 6)
         Me.TChartBMS.Name = "TChartBMS"
         Me.TChartBMS.Size = New System.Drawing.Size(900, 580)
@@ -709,6 +709,36 @@ Partial Class MainForm
         Me.LabelInterface.TabIndex = 57
         Me.LabelInterface.Text = ""
         '
+        'AreaEccentric
+        '
+        Me.AreaEccentric.Color = System.Drawing.Color.LightCyan
+        Me.AreaEccentric.Title = "eccentric"
+        '
+        'AreaUnloading
+        '
+        Me.AreaUnloading.Color = System.Drawing.Color.LightBlue
+        Me.AreaUnloading.Title = "unloading"
+        '
+        'AreaYielding
+        '
+        Me.AreaYielding.Color = System.Drawing.Color.LightSteelBlue
+        Me.AreaYielding.Title = "yielding"
+        '
+        'AreaBraking
+        '
+        Me.AreaBraking.Color = System.Drawing.Color.LightSkyBlue
+        Me.AreaBraking.Title = "braking"
+        '
+        'AreaConcentric
+        '
+        Me.AreaConcentric.Color = System.Drawing.Color.LightGreen
+        Me.AreaConcentric.Title = "concentric"
+        '
+        'AreaFlight
+        '
+        Me.AreaFlight.Color = System.Drawing.Color.LightYellow
+        Me.AreaFlight.Title = "flight"
+        '
         'FastLineForce
         '
         Me.FastLineForce.Color = System.Drawing.Color.Red
@@ -754,36 +784,6 @@ Partial Class MainForm
         Me.FastLineCompRightForce.Color = System.Drawing.Color.DarkGray
         Me.FastLineCompRightForce.Title = "comparison right force (N)"
         '
-        'AreaUnloading
-        '
-        Me.AreaUnloading.Color = System.Drawing.Color.LightBlue
-        Me.AreaUnloading.Title = "unloading"
-        '
-        'AreaYielding
-        '
-        Me.AreaYielding.Color = System.Drawing.Color.LightSteelBlue
-        Me.AreaYielding.Title = "yielding"
-        '
-        'AreaBraking
-        '
-        Me.AreaBraking.Color = System.Drawing.Color.LightSkyBlue
-        Me.AreaBraking.Title = "braking"
-        '
-        'AreaEccentric
-        '
-        Me.AreaEccentric.Color = System.Drawing.Color.LightCyan
-        Me.AreaEccentric.Title = "eccentric"
-        '
-        'AreaConcentric
-        '
-        Me.AreaConcentric.Color = System.Drawing.Color.LightGreen
-        Me.AreaConcentric.Title = "concentric"
-        '
-        'AreaFlight
-        '
-        Me.AreaFlight.Color = System.Drawing.Color.LightYellow
-        Me.AreaFlight.Title = "flight"
-        '
         'USBConnectionTimer
         '
         Me.USBConnectionTimer.Interval = 1000
@@ -807,7 +807,7 @@ Partial Class MainForm
         'MainForm
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
-        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.None
         Me.ClientSize = New System.Drawing.Size(1184, 740)
         Me.Controls.Add(Me.TabControl)
         Me.Controls.Add(Me.LabelMessage)
@@ -883,6 +883,12 @@ Partial Class MainForm
     Friend WithEvents CheckBoxShowBrake As CheckBox
     Friend WithEvents LabelMessage As Label
     Friend WithEvents LabelInterface As Label
+    Friend WithEvents AreaEccentric As Steema.TeeChart.Styles.Area
+    Friend WithEvents AreaUnloading As Steema.TeeChart.Styles.Area
+    Friend WithEvents AreaYielding As Steema.TeeChart.Styles.Area
+    Friend WithEvents AreaBraking As Steema.TeeChart.Styles.Area
+    Friend WithEvents AreaConcentric As Steema.TeeChart.Styles.Area
+    Friend WithEvents AreaFlight As Steema.TeeChart.Styles.Area
     Friend WithEvents FastLineForce As Steema.TeeChart.Styles.FastLine
     Friend WithEvents FastLineLeftForce As Steema.TeeChart.Styles.FastLine
     Friend WithEvents FastLineRightForce As Steema.TeeChart.Styles.FastLine
@@ -892,12 +898,6 @@ Partial Class MainForm
     Friend WithEvents FastLinePower As Steema.TeeChart.Styles.FastLine
     Friend WithEvents FastLineCompLeftForce As Steema.TeeChart.Styles.FastLine
     Friend WithEvents FastLineCompRightForce As Steema.TeeChart.Styles.FastLine
-    Friend WithEvents AreaUnloading As Steema.TeeChart.Styles.Area
-    Friend WithEvents AreaYielding As Steema.TeeChart.Styles.Area
-    Friend WithEvents AreaBraking As Steema.TeeChart.Styles.Area
-    Friend WithEvents AreaEccentric As Steema.TeeChart.Styles.Area
-    Friend WithEvents AreaConcentric As Steema.TeeChart.Styles.Area
-    Friend WithEvents AreaFlight As Steema.TeeChart.Styles.Area
     Friend WithEvents USBConnectionTimer As Timer
     Friend WithEvents USB_Read_Delay As Timer
     Friend WithEvents USB_Read_Period As Timer

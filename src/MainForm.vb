@@ -524,7 +524,7 @@ Partial Public Class MainForm
             XPV.Disconnected()
             DeviceDisconnected()
         End If
-        LabelInterface.Text = XPV.ShowXPVnStatus(Device > 0, Device, True)
+        LabelInterface.Text = XPV.ShowXPVnStatus(Device > 0, Device, False)
     End Sub
 
     Private Sub DeviceDisconnected()
@@ -556,7 +556,7 @@ Partial Public Class MainForm
         XPV6PlusInterface = Device >= 2 And Device <= 4
         XPV7Interface = Device >= 5
         WasConnected = True
-        LabelInterface.Text = XPV.ShowXPVnStatus(Device > 0, Device, True)
+        LabelInterface.Text = XPV.ShowXPVnStatus(Device > 0, Device, False)
         ReportStatus(LabelInterface.Text)
         If XPV6PlusInterface Or XPV7Interface Then
             demo = False
