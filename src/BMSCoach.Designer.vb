@@ -76,11 +76,12 @@ Partial Public Class BMSCoach
         Me.ListBoxFeedback.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.ListBoxFeedback.ForeColor = System.Drawing.Color.White
         Me.ListBoxFeedback.FormattingEnabled = True
+        Me.ListBoxFeedback.IntegralHeight = False
         Me.ListBoxFeedback.ItemHeight = 16
         Me.ListBoxFeedback.Items.AddRange(New Object() {"Peak Height", "Min Height", "Peak Velocity", "Min Velocity", "Peak Force", "Peak Power"})
         Me.ListBoxFeedback.Location = New System.Drawing.Point(8, 8)
         Me.ListBoxFeedback.Name = "ListBoxFeedback"
-        Me.ListBoxFeedback.Size = New System.Drawing.Size(252, 96)
+        Me.ListBoxFeedback.Size = New System.Drawing.Size(252, 112)
         Me.ListBoxFeedback.TabIndex = 0
         Me.ToolTip1.SetToolTip(Me.ListBoxFeedback, "Select the measure shown as feedback for each rep.")
         '
@@ -89,7 +90,7 @@ Partial Public Class BMSCoach
         Me.LabelTitleTarget.AutoSize = True
         Me.LabelTitleTarget.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.LabelTitleTarget.ForeColor = System.Drawing.Color.White
-        Me.LabelTitleTarget.Location = New System.Drawing.Point(8, 120)
+        Me.LabelTitleTarget.Location = New System.Drawing.Point(8, 131)
         Me.LabelTitleTarget.Name = "LabelTitleTarget"
         Me.LabelTitleTarget.Size = New System.Drawing.Size(46, 16)
         Me.LabelTitleTarget.TabIndex = 1
@@ -100,7 +101,7 @@ Partial Public Class BMSCoach
         Me.TextBoxTarget.BackColor = System.Drawing.Color.FromArgb(CType(CType(45, Byte), Integer), CType(CType(45, Byte), Integer), CType(CType(45, Byte), Integer))
         Me.TextBoxTarget.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.TextBoxTarget.ForeColor = System.Drawing.Color.White
-        Me.TextBoxTarget.Location = New System.Drawing.Point(110, 117)
+        Me.TextBoxTarget.Location = New System.Drawing.Point(110, 128)
         Me.TextBoxTarget.Name = "TextBoxTarget"
         Me.TextBoxTarget.Size = New System.Drawing.Size(150, 22)
         Me.TextBoxTarget.TabIndex = 2
@@ -111,7 +112,7 @@ Partial Public Class BMSCoach
         Me.CheckBoxAudioFeedback.AutoSize = True
         Me.CheckBoxAudioFeedback.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.CheckBoxAudioFeedback.ForeColor = System.Drawing.Color.White
-        Me.CheckBoxAudioFeedback.Location = New System.Drawing.Point(8, 152)
+        Me.CheckBoxAudioFeedback.Location = New System.Drawing.Point(8, 158)
         Me.CheckBoxAudioFeedback.Name = "CheckBoxAudioFeedback"
         Me.CheckBoxAudioFeedback.Size = New System.Drawing.Size(116, 20)
         Me.CheckBoxAudioFeedback.TabIndex = 3
@@ -342,21 +343,21 @@ Partial Public Class BMSCoach
         Me.VarName.HeaderText = "Measure"
         Me.VarName.Name = "VarName"
         Me.VarName.ReadOnly = True
-        Me.VarName.Width = 125
+        Me.VarName.Width = 138
         '
         'Value
         '
         Me.Value.HeaderText = "Value"
         Me.Value.Name = "Value"
         Me.Value.ReadOnly = True
-        Me.Value.Width = 70
+        Me.Value.Width = 62
         '
         'units
         '
         Me.units.HeaderText = "Units"
         Me.units.Name = "units"
         Me.units.ReadOnly = True
-        Me.units.Width = 52
+        Me.units.Width = 48
         '
         'LabelSymmetryGraph
         '
@@ -459,7 +460,7 @@ Partial Public Class BMSCoach
         'BMSCoach
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
-        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.None
         Me.BackColor = System.Drawing.Color.Black
         Me.ClientSize = New System.Drawing.Size(1184, 761)
         Me.Controls.Add(Me.TChartSymmetry)

@@ -38,6 +38,11 @@ Module BMSFunctions
         LoggingPackets = False
         samples = samplemax
         SampleRate = 1000
+        ' A user setting still at its default is saved as empty text under Mono; giving each
+        ' its own value makes My.Settings.Save write it.
+        For Each setting As System.Configuration.SettingsProperty In My.Settings.Properties
+            If setting.Attributes.Contains(GetType(System.Configuration.UserScopedSettingAttribute)) Then My.Settings(setting.Name) = My.Settings(setting.Name)
+        Next
     End Sub
 
     ''' <summary>
