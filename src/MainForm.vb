@@ -20,7 +20,7 @@ Partial Public Class MainForm
         ChangeLanguage()
         CheckDateLegal()
         OpenSquadFile(SquadFileName)
-        FindInterface()
+        If FindInterface() Then CheckValidLicense()
 
         TextBoxForceCalibrationFactor.Text = CStr(forcecalfactor)
         TextBoxVForceOffset.Text = CStr(forceoffset)
