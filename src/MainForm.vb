@@ -116,6 +116,7 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub ButtonCloseData_Click(sender As Object, e As EventArgs) Handles ButtonCloseData.Click
+        TChartBMS.Axes.Bottom.Automatic = True
         ClearArrays()
         ResetGraphs()
         ResetReadings()
@@ -179,6 +180,7 @@ Partial Public Class MainForm
             Exit Sub
         End If
         lastdatafile = filename
+        TChartBMS.Axes.Bottom.Automatic = True
         ProcessAndPlot()
         FeedDashboard()
     End Sub
@@ -361,7 +363,7 @@ Partial Public Class MainForm
             AddPhase(AreaConcentric, startconcentric * SampleRate, takeoff * SampleRate)
             AddPhase(AreaFlight, takeoff * SampleRate, landing * SampleRate)
         End If
-        TChartBMS.Axes.Bottom.Automatic = True
+        If graphvelocitybased Then TChartBMS.Axes.Bottom.Automatic = True
         TChartBMS.Axes.Left.Automatic = True
         TChartBMS.Refresh()
     End Sub

@@ -46,6 +46,28 @@ Namespace Steema.TeeChart
             Return New Rectangle(bounds.X + 64, bounds.Y + 12, Math.Max(1, bounds.Width - 64 - 20), Math.Max(1, bounds.Height - 12 - 48))
         End Function
 
+        ' Zoom as the chart does it: a left-button drag to the right shows that stretch of the bottom axis,
+        ' a drag to the left goes back to the whole data.
+        Private dragStart As Integer = -1
+
+        Protected Overrides Sub OnMouseDown(e As MouseEventArgs)
+            If e.Button = MouseButtons.Left Then dragStart = e.X
+            MyBase.OnMouseDown(e)
+        End Sub
+
+        Protected Overrides Sub OnMouseUp(e As MouseEventArgs)
+            If e.Button = MouseButtons.Left AndAlso dragStart >= 0 Then
+                If e.X > dragStart + 5 Then
+                    Dim low = Axes.Bottom.CalcPosPoint(dragStart), high = Axes.Bottom.CalcPosPoint(e.X)
+                    Axes.Bottom.Minimum = low : Axes.Bottom.Maximum = high
+                ElseIf e.X < dragStart - 5 Then
+                    Axes.Bottom.Automatic = True
+                End If
+                dragStart = -1
+            End If
+            MyBase.OnMouseUp(e)
+        End Sub
+
         Protected Overrides Sub OnPaint(e As PaintEventArgs)
             Render(e.Graphics, ClientRectangle)
         End Sub
