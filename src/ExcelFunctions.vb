@@ -19,7 +19,7 @@ Module ExcelFunctions
         ' An empty name means the dialog was cancelled, and the loaded squad stays as it was.
         If Not (MainForm.OpenFileDialogSquad.FileName = "") Then
             SquadFileName = MainForm.OpenFileDialogSquad.FileName
-            OpenExcelSquadFile()
+            If Not OpenExcelSquadFile() Then Exit Sub
             If InStr(SquadFileName, "\") = 0 Then SquadFileName = SquadFolder + "\" + SquadFileName
 
             LoadListBox()
@@ -74,7 +74,7 @@ Module ExcelFunctions
 
             MainForm.ButtonEditSquadFile.Text = "Refresh Squad List"
         Else
-            OpenExcelSquadFile()
+            If Not OpenExcelSquadFile() Then Exit Sub
             LoadListBox()
             CloseExcelSquadFile()
             MainForm.ButtonEditSquadFile.Text = "Edit Squad File"
