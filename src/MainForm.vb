@@ -98,7 +98,7 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub TextBoxSearchString_TextChanged(sender As Object, e As EventArgs) Handles TextBoxSearchString.TextChanged
-        If TextBoxSearchString.Text <> "Enter search text" Then SquadSearchStringChanged()
+        SquadSearchStringChanged()
     End Sub
 
     Private Sub ListBoxSquad_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ListBoxSquad.SelectedIndexChanged
