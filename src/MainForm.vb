@@ -148,33 +148,18 @@ Partial Public Class MainForm
     End Sub
 
     ''' <summary>
-    ''' ask True lets the user pick the trial; False opens the one named in filename. A
-    ''' force-plate Excel export goes through ImportExcelData, anything else is read as a saved
-    ''' trial.
+    ''' ask True lets the user pick the trial; False opens the one named in filename.
     ''' </summary>
     Public Sub OpenDataFile(ByVal ask As Boolean)
         If ask Then
-            OpenFileDialogSystem.InitialDirectory = datafolder
-            OpenFileDialogSystem.Title = "Open a trial"
-            OpenFileDialogSystem.FileName = ""
-            OpenFileDialogSystem.Filter = "Trials (*.txt;*.xls;*.xlsx)|*.txt;*.xls;*.xlsx|All files (*.*)|*.*"
-            If OpenFileDialogSystem.ShowDialog() <> DialogResult.OK Then Exit Sub
+            If Not AskForTrial("Open a trial") Then Exit Sub
             filename = OpenFileDialogSystem.FileName
         End If
         ClearArrays()
         ResetGraphs()
         ResetReadings()
         SampleCount = 0
-        Try
-            If LCase(filename).EndsWith(".xls") Or LCase(filename).EndsWith(".xlsx") Then
-                ImportExcelData(filename, False)
-            Else
-                LoadTrial(filename, False)
-            End If
-        Catch ex As Exception
-            ReportStatus("Unable to open " & filename & vbCrLf & ex.Message)
-            SampleCount = 0
-        End Try
+        ReadTrial(filename, False)
         If SampleCount = 0 Then
             LabelMessage.Text = "No trial data in " & FileNameOnly(filename)
             Exit Sub
@@ -190,35 +175,43 @@ Partial Public Class MainForm
     ''' length, so those are kept aside and put back.
     ''' </summary>
     Public Sub OpenComparisonDataFile(ByVal ask As Boolean)
-        If ask Then
-            OpenFileDialogSystem.InitialDirectory = datafolder
-            OpenFileDialogSystem.Title = "Open a comparison trial"
-            OpenFileDialogSystem.FileName = ""
-            OpenFileDialogSystem.Filter = "Trials (*.txt;*.xls;*.xlsx)|*.txt;*.xls;*.xlsx|All files (*.*)|*.*"
-            If OpenFileDialogSystem.ShowDialog() <> DialogResult.OK Then Exit Sub
-        End If
-        Dim compfile As String = OpenFileDialogSystem.FileName
+        If ask AndAlso Not AskForTrial("Open a comparison trial") Then Exit Sub
         Dim keepmass As Single = SubjectBodyMass
         Dim keeprate As Integer = SampleRate
         Dim keepcount As Integer = SampleCount
         ClearComparisonArrays()
-        Try
-            If LCase(compfile).EndsWith(".xls") Or LCase(compfile).EndsWith(".xlsx") Then
-                ImportExcelData(compfile, True)
-                compsamplecount = SampleCount
-            Else
-                LoadTrial(compfile, True)
-            End If
-            compweight = SubjectBodyMass
-            compsamplerate = SampleRate
-        Catch ex As Exception
-            ReportStatus("Unable to open " & compfile & vbCrLf & ex.Message)
-        End Try
+        ReadTrial(OpenFileDialogSystem.FileName, True)
+        compweight = SubjectBodyMass
+        compsamplerate = SampleRate
         SubjectBodyMass = keepmass
         SampleRate = keeprate
         SampleCount = keepcount
         comparisonoffset = 0
         ProcessAndPlot()
+    End Sub
+
+    Private Function AskForTrial(ByVal title As String) As Boolean
+        OpenFileDialogSystem.InitialDirectory = datafolder
+        OpenFileDialogSystem.Title = title
+        OpenFileDialogSystem.FileName = ""
+        OpenFileDialogSystem.Filter = "Trials (*.txt;*.xls;*.xlsx)|*.txt;*.xls;*.xlsx|All files (*.*)|*.*"
+        Return OpenFileDialogSystem.ShowDialog() = DialogResult.OK
+    End Function
+
+    ''' <summary>
+    ''' A force-plate Excel export goes through ImportExcelData, anything else is read as a saved
+    ''' trial.
+    ''' </summary>
+    Private Sub ReadTrial(ByVal trialfile As String, ByVal comparison As Boolean)
+        Try
+            If LCase(trialfile).EndsWith(".xls") Or LCase(trialfile).EndsWith(".xlsx") Then
+                ImportExcelData(trialfile, comparison)
+            Else
+                LoadTrial(trialfile, comparison)
+            End If
+        Catch ex As Exception
+            ReportStatus("Unable to open " & trialfile & vbCrLf & ex.Message)
+        End Try
     End Sub
 
     ''' <summary>
