@@ -225,6 +225,7 @@ Partial Public Class BMSCoach
             End Select
             ' Clearing the flag makes later calls add bars one at a time.
             NewGraph = False
+            bars = reps
         End If
     End Sub
 

@@ -450,7 +450,7 @@ Module BMSFunctions
             Fc = Fc / 0.802   'correct for cut off frequency
 
             K = Tan(3.141592654 * Fc / Fs)
-            Root = Sqrt(2 * K)
+            Root = Sqrt(2) * K
             KSquared = K * K
             ' The feed-forward coefficients are a, 2a and a; d and e weight the two previous
             ' outputs.

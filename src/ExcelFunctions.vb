@@ -20,7 +20,7 @@ Module ExcelFunctions
         If Not (MainForm.OpenFileDialogSquad.FileName = "") Then
             SquadFileName = MainForm.OpenFileDialogSquad.FileName
             If Not OpenExcelSquadFile() Then Exit Sub
-            If InStr(SquadFileName, "\") = 0 Then SquadFileName = SquadFolder + "\" + SquadFileName
+            If InStr(SquadFileName, "\") = 0 And InStr(SquadFileName, "/") = 0 Then SquadFileName = SquadFolder + "\" + SquadFileName
 
             LoadListBox()
             CloseExcelSquadFile()
@@ -67,7 +67,7 @@ Module ExcelFunctions
         ' opens squad file in Excel
 
         If MainForm.ButtonEditSquadFile.Text = "Edit Squad File" Then
-            If InStr(SquadFileName, "\") = 0 Then SquadFileName = SquadFolder + "\" + SquadFileName
+            If InStr(SquadFileName, "\") = 0 And InStr(SquadFileName, "/") = 0 Then SquadFileName = SquadFolder + "\" + SquadFileName
 
             Dim fname As String = SquadFileName
             Process.Start(fname)
@@ -324,7 +324,7 @@ Module ExcelFunctions
 
         ' If there is no path, then assume the file is in the default squad folder
 
-        If InStr(SquadFileName, "\") = 0 Then SquadFileName = SquadFolder + "\" + SquadFileName
+        If InStr(SquadFileName, "\") = 0 And InStr(SquadFileName, "/") = 0 Then SquadFileName = SquadFolder + "\" + SquadFileName
 
         ' This runs in a separate hidden Excel instance, so Workbooks(1) below is always the squad
         ' file.

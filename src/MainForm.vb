@@ -98,7 +98,7 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub TextBoxSearchString_TextChanged(sender As Object, e As EventArgs) Handles TextBoxSearchString.TextChanged
-        SquadSearchStringChanged()
+        If TextBoxSearchString.Text <> "Enter search text" Then SquadSearchStringChanged()
     End Sub
 
     Private Sub ListBoxSquad_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ListBoxSquad.SelectedIndexChanged
@@ -463,7 +463,7 @@ Partial Public Class MainForm
         Else
             Dim flowstopped As Integer = 0
             XPV.ReadToBuffer(True)
-            XPV.ParseOnFly(Device, True, True, OptionList(7), flowstopped)
+            XPV.ParseOnFly(Device, False, True, OptionList(7), flowstopped)
             If Not collectingdata Then Exit Sub
             ConvertNewSamples()
             If NoDataThisTime Or flowstopped = 5 Then XPV.RecoverFromDataLoss()

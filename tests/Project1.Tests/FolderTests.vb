@@ -1,0 +1,25 @@
+''' <summary>Job: start-up finds its three folders by their marker files.</summary>
+Public Class FolderTests
+
+    <Fact>
+    Public Sub FindBMSFolders_TrueWithAllMarkers_FalseAfterAskingWhenOneIsMissing()
+        Ui.Run(Sub()
+                   Directory.CreateDirectory(Ui.Temp & "DataFolder")
+                   Directory.CreateDirectory(Ui.Temp & "MediaFiles")
+                   File.WriteAllText(Ui.Temp & "BMSLicense.enc", "")
+                   File.WriteAllText(Ui.Temp & "DataFolder/Squad.xlsx", "")
+                   File.WriteAllText(Ui.Temp & "MediaFiles/yes.wav", "")
+                   SquadFolder = Ui.Temp & "DataFolder/"
+                   MediaFolder = Ui.Temp & "MediaFiles/"
+                   Assert.True(FindBMSFolders())
+                   Assert.Equal(Ui.Temp, AppDataFolder)
+                   Assert.Equal("", String.Join(" ## ", Ui.Dismissed))
+
+                   File.Delete(Ui.Temp & "MediaFiles/yes.wav")
+                   Assert.False(FindBMSFolders())
+                   Assert.Contains(Ui.Dismissed, Function(d) d.Contains("Unable to find the media files"))
+                   Assert.Contains(Ui.Dismissed, Function(d) d.StartsWith("Find a media file"))      ' the file dialog
+                   Assert.Contains("MediaFolder NOT found", Ui.StatusLog())
+               End Sub)
+    End Sub
+End Class
