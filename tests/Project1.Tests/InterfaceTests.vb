@@ -75,6 +75,27 @@ Public Class InterfaceTests
                End Sub)
     End Sub
 
+    <Fact>
+    Public Sub ZeroButtons_TakeTheLatestReadingAsOffset_ShowAndLogIt()
+        Ui.Run(Sub()
+                   Dim main = App.Forms.MainForm
+                   TrialTests.OpenExport(70, 1000)                                    ' ends standing at body weight
+                   forceoffset = 0 : displacementoffset = 0
+                   For i = 0 To SampleCount - 1
+                       displacementraw(i) = 0.25F
+                   Next
+                   Dim click = GetType(Button).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                   click.Invoke(main.ButtonZeroVForce, {EventArgs.Empty})            ' the main window is not shown here
+                   click.Invoke(main.ButtonZeroDisp, {EventArgs.Empty})
+                   Assert.InRange(forceoffset, 70 * 9.807 - 1, 70 * 9.807 + 1)
+                   Assert.Equal(0.25F, displacementoffset)
+                   Assert.Equal(datacollect, calmode)
+                   Assert.Equal(CStr(forceoffset), main.TextBoxVForceOffset.Text)
+                   Assert.EndsWith(" 0.25 " & main.TextBoxForceCalibrationFactor.Text & " " & CStr(forceoffset),
+                                   File.ReadAllLines(AppDataFolder & "BMSCalibrationLog.txt").Last())
+               End Sub)
+    End Sub
+
     ''' <summary>'#', a prefix up to 'H', then channels 1-6, their 16-bit sum and the heart code, each 4 hex digits followed by ",H" (the last by ",").</summary>
     Private Shared Function LongPacket(ch As Integer(), Optional sumError As Integer = 0) As String
         Dim sum = (ch.Sum() + sumError) And &HFFFF
