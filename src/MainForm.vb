@@ -85,8 +85,17 @@ Partial Public Class MainForm
         OpenSquadFile("NA")
     End Sub
 
+    ''' <summary>
+    ''' Where no program opens the squad file (Mono on Linux cannot open a document), the user
+    ''' edits it in a spreadsheet program of their own and the button still offers the refresh.
+    ''' </summary>
     Private Sub ButtonEditSquadFile_Click(sender As Object, e As EventArgs) Handles ButtonEditSquadFile.Click
-        EditSquadFile()
+        Try
+            EditSquadFile()
+        Catch ex As System.ComponentModel.Win32Exception
+            ReportStatus("Unable to open " & SquadFileName & " in its program: " & ex.Message)
+            ButtonEditSquadFile.Text = "Refresh Squad List"
+        End Try
     End Sub
 
     Private Sub TextBoxSearchString_GotFocus(sender As Object, e As EventArgs) Handles TextBoxSearchString.GotFocus
