@@ -126,6 +126,10 @@ Partial Public Class MainForm
 
     Private Sub ButtonCloseData_Click(sender As Object, e As EventArgs) Handles ButtonCloseData.Click
         TChartBMS.Axes.Bottom.Automatic = True
+        ClearTrial()
+    End Sub
+
+    Private Sub ClearTrial()
         ClearArrays()
         ResetGraphs()
         ResetReadings()
@@ -134,7 +138,7 @@ Partial Public Class MainForm
 
     Private Sub ButtonSaveData_Click(sender As Object, e As EventArgs) Handles ButtonSaveData.Click
         If SampleCount = 0 Then Exit Sub
-        SaveTrial(Path.Combine(datafolder, SubjectLastName & SubjectFirstName & DateTime.Now.ToString("yyyyMMdd-HHmmss") & ".txt"))
+        SaveTrial(NewTrialFileName())
     End Sub
 
     ''' <summary>
@@ -164,10 +168,7 @@ Partial Public Class MainForm
             If Not AskForTrial("Open a trial") Then Exit Sub
             filename = OpenFileDialogSystem.FileName
         End If
-        ClearArrays()
-        ResetGraphs()
-        ResetReadings()
-        SampleCount = 0
+        ClearTrial()
         ReadTrial(filename, False)
         If SampleCount = 0 Then
             LabelMessage.Text = "No trial data in " & FileNameOnly(filename)
@@ -243,6 +244,13 @@ Partial Public Class MainForm
         lastdatafile = trialfile
         ReportStatus("Trial saved to " & trialfile)
     End Sub
+
+    ''' <summary>
+    ''' A new trial is named after the subject and the time, in datafolder.
+    ''' </summary>
+    Private Function NewTrialFileName() As String
+        Return Path.Combine(datafolder, SubjectLastName & SubjectFirstName & DateTime.Now.ToString("yyyyMMdd-HHmmss") & ".txt")
+    End Function
 
     Public Sub LoadTrial(ByVal trialfile As String, ByVal comparison As Boolean)
         Dim inv As CultureInfo = CultureInfo.InvariantCulture
@@ -398,10 +406,7 @@ Partial Public Class MainForm
             LabelMessage.Text = "No licensed interface: nothing collected (Demonstration and analysis only)"
             Exit Sub
         End If
-        ClearArrays()
-        ResetGraphs()
-        ResetReadings()
-        SampleCount = 0
+        ClearTrial()
         CurIndex = 0
         LastIndex = 0
         convertedindex = 0
@@ -438,7 +443,7 @@ Partial Public Class MainForm
         collectingdata = False
         StartStopButtonLanguage("start")
         If SampleCount = 0 Then Exit Sub
-        SaveTrial(Path.Combine(datafolder, SubjectLastName & SubjectFirstName & DateTime.Now.ToString("yyyyMMdd-HHmmss") & ".txt"))
+        SaveTrial(NewTrialFileName())
         ProcessAndPlot()
         FeedDashboard()
     End Sub
@@ -524,14 +529,13 @@ Partial Public Class MainForm
             XPV.StartingDevice(StartingBaudRate)
         ElseIf status = -5 And Device <> -5 Then
             USBDisconnection = True
-            Device = -3
-            XPV.Disconnected()
             DeviceDisconnected()
         End If
         LabelInterface.Text = XPV.ShowXPVnStatus(Device > 0, Device, False)
     End Sub
 
     Private Sub DeviceDisconnected()
+        XPV.Disconnected()
         WasConnected = False
         XPV6PlusInterface = False
         XPV7Interface = False
@@ -547,8 +551,6 @@ Partial Public Class MainForm
     ''' </summary>
     Public Sub ConnectionComplete()
         If USBDisconnection Then
-            Device = -3
-            XPV.Disconnected()
             DeviceDisconnected()
             Exit Sub
         End If
