@@ -195,7 +195,7 @@ Partial Public Class BMSCoach
         Dim PeakHeights As Object = 0.0
         Dim MinHeights As Object = 0.0
         Dim ContTimes As Object = 0.0
-        Dim PeakVel As Object = 0.0
+        Dim PeakVels As Object = 0.0
         Dim PkPows As Object = 0.0
         Dim PkForcesLeft As Object = 0.0
         Dim PkForcesRight As Object = 0.0
@@ -205,7 +205,7 @@ Partial Public Class BMSCoach
             PeakHeights = PeakHeights + MaxHt(p)
             MinHeights = MinHeights + MinHt(p)
             ContTimes = ContTimes + ConTm(p)
-            PeakVel = PeakVel + MaxV(p)
+            PeakVels = PeakVels + MaxV(p)
             PkPows = PkPows + MnPow(p)
             PkForcesLeft = PkForcesLeft + WorkDone(p)
             PkForcesRight = PkForcesRight + WorkDone(p)
@@ -222,7 +222,7 @@ Partial Public Class BMSCoach
         PeakHeights = PeakHeights / reps
         MinHeights = MinHeights / reps
         ContTimes = ContTimes / reps
-        PeakVel = PeakVel / reps
+        PeakVels = PeakVels / reps
         PkPows = PkPows / reps
         PkForcesLeft = PkForcesLeft / reps
 

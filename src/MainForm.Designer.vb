@@ -743,46 +743,55 @@ Partial Class MainForm
         '
         Me.FastLineForce.Color = System.Drawing.Color.Red
         Me.FastLineForce.Title = "force (N)"
+        Me.FastLineForce.XValues.Order = Steema.TeeChart.Styles.ValueListOrder.None
         '
         'FastLineLeftForce
         '
         Me.FastLineLeftForce.Color = System.Drawing.Color.Orange
         Me.FastLineLeftForce.Title = "left force (N)"
+        Me.FastLineLeftForce.XValues.Order = Steema.TeeChart.Styles.ValueListOrder.None
         '
         'FastLineRightForce
         '
         Me.FastLineRightForce.Color = System.Drawing.Color.Brown
         Me.FastLineRightForce.Title = "right force (N)"
+        Me.FastLineRightForce.XValues.Order = Steema.TeeChart.Styles.ValueListOrder.None
         '
         'FastLineDisplacement
         '
         Me.FastLineDisplacement.Color = System.Drawing.Color.Blue
         Me.FastLineDisplacement.Title = "displacement (m)"
+        Me.FastLineDisplacement.XValues.Order = Steema.TeeChart.Styles.ValueListOrder.None
         '
         'FastLineVelocity
         '
         Me.FastLineVelocity.Color = System.Drawing.Color.Green
         Me.FastLineVelocity.Title = "velocity (m/s)"
+        Me.FastLineVelocity.XValues.Order = Steema.TeeChart.Styles.ValueListOrder.None
         '
         'FastLineAcceleration
         '
         Me.FastLineAcceleration.Color = System.Drawing.Color.Purple
         Me.FastLineAcceleration.Title = "acceleration (m/s2)"
+        Me.FastLineAcceleration.XValues.Order = Steema.TeeChart.Styles.ValueListOrder.None
         '
         'FastLinePower
         '
         Me.FastLinePower.Color = System.Drawing.Color.DarkCyan
         Me.FastLinePower.Title = "power (W)"
+        Me.FastLinePower.XValues.Order = Steema.TeeChart.Styles.ValueListOrder.None
         '
         'FastLineCompLeftForce
         '
         Me.FastLineCompLeftForce.Color = System.Drawing.Color.Gray
         Me.FastLineCompLeftForce.Title = "comparison left force (N)"
+        Me.FastLineCompLeftForce.XValues.Order = Steema.TeeChart.Styles.ValueListOrder.None
         '
         'FastLineCompRightForce
         '
         Me.FastLineCompRightForce.Color = System.Drawing.Color.DarkGray
         Me.FastLineCompRightForce.Title = "comparison right force (N)"
+        Me.FastLineCompRightForce.XValues.Order = Steema.TeeChart.Styles.ValueListOrder.None
         '
         'USBConnectionTimer
         '

@@ -123,4 +123,18 @@ Public Class DashboardTests
                    End Try
                End Sub)
     End Sub
+
+    <Fact>
+    Public Sub GridPeakVelocity_IsTheLatestRep()
+        Ui.Run(Sub()
+                   Try
+                       Dim coach = ShowCoach("Peak Velocity", "2")
+                       Rep(2.3, 1500) : Rep(1.96, 1500) : Rep(2.55, 1500)
+                       coach.UpdateSummaries()
+                       Assert.Equal({"Peak Velocity", "2.550", "m/s"}, coach.DataGridMeasures.Rows(3).Cells.Cast(Of DataGridViewCell).Select(Function(c) CStr(c.Value)))
+                   Finally
+                       HideCoach()
+                   End Try
+               End Sub)
+    End Sub
 End Class

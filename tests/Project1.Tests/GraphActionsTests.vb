@@ -47,4 +47,22 @@ Public Class GraphActionsTests
                    End Try
                End Sub)
     End Sub
+
+    <Fact>
+    Public Sub VelocityBase_DrawsEachTraceInTimeOrder()
+        Ui.Run(Sub()
+                   TrialTests.OpenExport(70, 1000)
+                   Dim actions = App.Forms.GraphActions
+                   Try
+                       actions.Show()
+                       actions.RadioButtonGraphVelocityBase.Checked = True
+                       Dim xs = App.Forms.MainForm.FastLineForce.XValues
+                       Assert.Equal(SampleCount, xs.Count)
+                       Assert.Equal(velocity.Take(SampleCount).Select(Function(v) CDbl(v)), Enumerable.Range(0, xs.Count).Select(Function(i) xs(i)))
+                   Finally
+                       actions.RadioButtonGraphTimeBase.Checked = True
+                       actions.Close()
+                   End Try
+               End Sub)
+    End Sub
 End Class
