@@ -386,7 +386,6 @@ Namespace Steema.TeeChart
         Public Sub Preview()
             Using doc As New PrintDocument(), dlg As New PrintPreviewDialog()
                 AddHandler doc.PrintPage, Sub(sender, e) chart.Render(e.Graphics, e.MarginBounds)
-                doc.DefaultPageSettings.Landscape = True
                 dlg.Document = doc
                 dlg.ShowDialog()
             End Using
