@@ -385,8 +385,27 @@ Namespace Steema.TeeChart
         ''' <summary>Print preview of one page holding the chart within the margins.</summary>
         Public Sub Preview()
             Using doc As New PrintDocument(), dlg As New PrintPreviewDialog()
-                AddHandler doc.PrintPage, Sub(sender, e) chart.Render(e.Graphics, e.MarginBounds)
+                ' Drawn through a bitmap: Mono places text on a printer page at another scale than lines.
+                AddHandler doc.PrintPage,
+                    Sub(sender, e)
+                        Using bmp As New Bitmap(e.MarginBounds.Width, e.MarginBounds.Height)
+                            Using g = Graphics.FromImage(bmp)
+                                chart.Render(g, New Rectangle(Point.Empty, bmp.Size))
+                            End Using
+                            e.Graphics.DrawImage(bmp, e.MarginBounds)
+                        End Using
+                    End Sub
                 dlg.Document = doc
+                ' Mono's preview leaves its print button (the toolbar's first) unimplemented, and its own
+                ' PrintController sends nothing to the printer.
+                For Each bar In dlg.Controls.OfType(Of ToolBar)()
+                    AddHandler bar.ButtonClick,
+                        Sub(sender, e)
+                            If e.Button IsNot bar.Buttons(0) Then Return
+                            doc.PrintController = New StandardPrintController()
+                            doc.Print()
+                        End Sub
+                Next
                 dlg.ShowDialog()
             End Using
         End Sub
