@@ -72,6 +72,15 @@ Namespace Steema.TeeChart
             Render(e.Graphics, ClientRectangle)
         End Sub
 
+        ''' <summary>The chart drawn into a new bitmap of w × h pixels.</summary>
+        Friend Function RenderBitmap(w As Integer, h As Integer) As Bitmap
+            Dim bmp As New Bitmap(w, h)
+            Using g = Graphics.FromImage(bmp)
+                Render(g, New Rectangle(0, 0, w, h))
+            End Using
+            Return bmp
+        End Function
+
         ''' <summary>Draws the whole chart into bounds of g (screen, export image or printed page).</summary>
         Friend Sub Render(g As Graphics, bounds As Rectangle)
             Dim plot = PlotRect(bounds)
@@ -359,10 +368,7 @@ Namespace Steema.TeeChart
         Public Sub CopyToClipboard()
             Dim w = If(Width > 0, Width, Math.Max(1, chart.Width)), h = If(Height > 0, Height, Math.Max(1, chart.Height))
             ' Not disposed: Mono's clipboard keeps the image itself and reads it when it is pasted.
-            Dim bmp As New Bitmap(w, h)
-            Using g = Graphics.FromImage(bmp)
-                chart.Render(g, New Rectangle(0, 0, w, h))
-            End Using
+            Dim bmp = chart.RenderBitmap(w, h)
             If GrayScale Then
                 Using g = Graphics.FromImage(bmp), attr As New ImageAttributes(), copy As New Bitmap(bmp)
                     Dim l = {0.299F, 0.587F, 0.114F}
@@ -388,10 +394,7 @@ Namespace Steema.TeeChart
                 ' Drawn through a bitmap: Mono places text on a printer page at another scale than lines.
                 AddHandler doc.PrintPage,
                     Sub(sender, e)
-                        Using bmp As New Bitmap(e.MarginBounds.Width, e.MarginBounds.Height)
-                            Using g = Graphics.FromImage(bmp)
-                                chart.Render(g, New Rectangle(Point.Empty, bmp.Size))
-                            End Using
+                        Using bmp = chart.RenderBitmap(e.MarginBounds.Width, e.MarginBounds.Height)
                             e.Graphics.DrawImage(bmp, e.MarginBounds)
                         End Using
                     End Sub
