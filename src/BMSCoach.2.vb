@@ -111,10 +111,12 @@ Partial Public Class BMSCoach
             rat = Val((LabelValue.Text)) / Val((TextBoxTarget.Text))
         End If
 
-        ' For example, 0.450 against a target of 0.500 gives 0.9, which is shown in salmon.
+        ' For example, 0.450 against a target of 0.500 gives 0.9, which is shown in salmon. Min
+        ' measures are judged as the rebuild below judges them: only a value below the target is
+        ' on target.
         LabelRatio.Text = Format(rat, "0.0")
         Dim crossedover As Boolean
-        If rat >= 1 Then
+        If If(balboatit.StartsWith("Min"), Val(LabelValue.Text) < Val(TextBoxTarget.Text), rat >= 1) Then
             crossedover = True
             LabelRatio.ForeColor = Color.LightGreen
         Else

@@ -2,9 +2,10 @@ Partial Public Class BMSCoach
     Inherits System.Windows.Forms.Form
 
     Public Sub PlotForce()
-        ' Raises the shared sample count, so with fewer than 10 recorded samples entries up to
-        ' index 8 are still plotted.
-        If PublicStorage.SampleCount < 10 Then PublicStorage.SampleCount = 10
+        ' Plots at least 10 samples, so with fewer recorded the axes still span index 9; the shared
+        ' sample count is left as it is.
+        Dim count As Integer = PublicStorage.SampleCount
+        If count < 10 Then count = 10
         Dim s As Long
         Dim maxatrialstart As Single
 
@@ -29,9 +30,9 @@ Partial Public Class BMSCoach
             Me.LineRightForce.Clear()    'Ready chart to receive new data
             Me.LineRightForce.Visible = True
 
-            ' Starts at index 1 and stops two short of the count. With SampleCount = 10, samples 1
-            ' to 8 are drawn while the time axis still ends at timepoint(9).
-            For s = 1 To PublicStorage.SampleCount - 2
+            ' Starts at index 1 and runs to the last sample, as the symmetry loop below does. With
+            ' 10 samples, samples 1 to 9 are drawn and the time axis ends at timepoint(9).
+            For s = 1 To count - 1
                 If maxatrialstart < force(s) Then maxatrialstart = force(s)
                 Me.FastLineCoachForce.Add(timepoint(s), force(s))
                 Me.LineLeftForce.Add(timepoint(s), forceleft(s))
@@ -41,7 +42,7 @@ Partial Public Class BMSCoach
             ' negative forces fall below the visible range.
             TChartForceGraph.Axes.Left.Maximum = maxatrialstart
             TChartForceGraph.Axes.Left.Minimum = 0
-            TChartForceGraph.Axes.Bottom.Maximum = timepoint(PublicStorage.SampleCount - 1)
+            TChartForceGraph.Axes.Bottom.Maximum = timepoint(count - 1)
             TChartForceGraph.Axes.Bottom.Minimum = 0
 
             ' CHART 2: SYMMETRY
@@ -56,13 +57,12 @@ Partial Public Class BMSCoach
             Dim maxsym As Single = 0
             Dim symvalue As Single
             Me.LineSymmetry.Visible = True
-            ' Runs one sample further than the force loop above.
-            For s = 1 To PublicStorage.SampleCount - 1
+            For s = 1 To count - 1
 
                 ' Positive means the right side is higher. Right 600 N and left 500 N give +100.
                 symvalue = forceright(s) - forceleft(s)
-                ' UPDATE MAXIMUM SYMMETRY VALUE FOR X AXIS
-                If maxsym < symvalue Then maxsym = symvalue
+                ' UPDATE MAXIMUM SYMMETRY VALUE FOR X AXIS, either side
+                If maxsym < Math.Abs(symvalue) Then maxsym = Math.Abs(symvalue)
 
                 '  UPDATE SYMMETRY GRAPH
                 If force(s) > forcethreshold Then
@@ -76,7 +76,7 @@ Partial Public Class BMSCoach
             Next s
 
             ' UPDATE LEFT AND RIGHT AXIS
-            TChartSymmetry.Axes.Left.Maximum = timepoint(PublicStorage.SampleCount - 1)
+            TChartSymmetry.Axes.Left.Maximum = timepoint(count - 1)
             TChartSymmetry.Axes.Left.Minimum = 0
 
             TChartSymmetry.Axes.Bottom.Maximum = maxsym
@@ -299,6 +299,7 @@ Partial Public Class BMSCoach
             .BorderStyle = BorderStyle.None
             .Width = 72
             .Height = 37
+            .Location = New Point(xloc, yloc)
             .Controls.Add(VarDispTitle)
             .Controls.Add(VarDispUnits)
             .Controls.Add(VarDispValue)
@@ -310,7 +311,7 @@ Partial Public Class BMSCoach
         With VarDispTitle
             .BackColor = Color.Black
             .Text = title
-            .Font = New Font("Ariel", 8)
+            .Font = New Font("Arial", 8)
             .ForeColor = Color.White
             .Location = New Point(3, 3)
             .BorderStyle = BorderStyle.None
@@ -319,7 +320,7 @@ Partial Public Class BMSCoach
         With VarDispUnits
             .BackColor = Color.Black
             .Text = units
-            .Font = New Font("Ariel", 6)
+            .Font = New Font("Arial", 6)
             .ForeColor = Color.LightGray
             .Location = New Point(49, 20)
             .BorderStyle = BorderStyle.None
@@ -328,7 +329,7 @@ Partial Public Class BMSCoach
         With VarDispValue
             .BackColor = Color.Black
             .Text = Format(value, "0.00")
-            .Font = New Font("Ariel", 10, FontStyle.Bold)
+            .Font = New Font("Arial", 10, FontStyle.Bold)
             .ForeColor = Color.White
             .Location = New Point(6, 18)
             .BorderStyle = BorderStyle.None
@@ -362,6 +363,8 @@ Partial Public Class BMSCoach
         LabelFirstName.Text = SubjectFirstName
         LabelLastName.Text = SubjectLastName
         LabelID.Text = "ID: " + SubjectID
+        ' The previous picture is released first, so its file is not kept locked.
+        If PictureBoxSubject.Image IsNot Nothing Then PictureBoxSubject.Image.Dispose() : PictureBoxSubject.Image = Nothing
         If SubjectImageFile IsNot Nothing Then
             ' Image.FromFile keeps the file locked while the image is in use and throws if the
             ' file is missing.

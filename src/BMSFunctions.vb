@@ -21,7 +21,7 @@ Module BMSFunctions
     ''' <summary>
     ''' Milliseconds since Windows started; delay uses only differences between two readings.
     ''' </summary>
-    Public Declare Function timeGetTime Lib "winmm.dll" () As Long
+    Public Declare Function timeGetTime Lib "winmm.dll" () As UInteger
 
     Public Sub InitialiseSettings()
         ' The INI file lives beside the program; the start values below are set nowhere else.
@@ -650,9 +650,9 @@ Module BMSFunctions
                     velocity(i) = velocity(i - 1)
                 End If
                 If velocity(i) > velocity(i - 1) Then
-                    displacement(i) = displacement(i - 1) + velocity(i) / SampleRate + (velocity(i) - velocity(i - 1)) / SampleRate / 2
+                    displacement(i) = displacement(i - 1) + velocity(i - 1) / SampleRate + (velocity(i) - velocity(i - 1)) / SampleRate / 2
                 Else
-                    displacement(i) = displacement(i - 1) + velocity(i - 1) / SampleRate + (velocity(i - 1) - velocity(i)) / SampleRate / 2
+                    displacement(i) = displacement(i - 1) + velocity(i) / SampleRate + (velocity(i - 1) - velocity(i)) / SampleRate / 2
 
                 End If
                 If velocity(i) = velocity(i - 1) Then
@@ -666,26 +666,26 @@ Module BMSFunctions
                 dispzero = 0.0
                 velzero = 0.0
                 compvelocity(0) = velzero
-                compdisplacement(0) = dispzero + velocity(0) / SampleRate
+                compdisplacement(0) = dispzero + velocity(0) / compsamplerate
                 comppower(0) = compforce(0) * compvelocity(0)
                 compacceleration(0) = compforce(0) / compweight - 9.807
-                For i = 1 To SampleCount - 1
+                For i = 1 To compsamplecount - 1
                     prevforce = compforce(i - 1)
                     nextforce = compforce(i)
                     prevforce = prevforce - compweight * 9.807
                     nextforce = nextforce - compweight * 9.807
                     If nextforce > prevforce Then
-                        compvelocity(i) = compvelocity(i - 1) + prevforce / SampleRate / compweight + (nextforce - prevforce) / SampleRate / compweight / 2
+                        compvelocity(i) = compvelocity(i - 1) + prevforce / compsamplerate / compweight + (nextforce - prevforce) / compsamplerate / compweight / 2
                     Else
-                        compvelocity(i) = compvelocity(i - 1) + nextforce / SampleRate / compweight + (prevforce - nextforce) / SampleRate / compweight / 2
+                        compvelocity(i) = compvelocity(i - 1) + nextforce / compsamplerate / compweight + (prevforce - nextforce) / compsamplerate / compweight / 2
                     End If
                     If prevforce = 0 And nextforce = 0 Then
                         compvelocity(i) = compvelocity(i - 1)
                     End If
                     If compvelocity(i) > compvelocity(i - 1) Then
-                        compdisplacement(i) = compdisplacement(i - 1) + compvelocity(i) / SampleRate + (compvelocity(i) - compvelocity(i - 1)) / SampleRate / 2
+                        compdisplacement(i) = compdisplacement(i - 1) + compvelocity(i - 1) / compsamplerate + (compvelocity(i) - compvelocity(i - 1)) / compsamplerate / 2
                     Else
-                        compdisplacement(i) = compdisplacement(i - 1) + compvelocity(i - 1) / SampleRate + (compvelocity(i - 1) - compvelocity(i)) / SampleRate / 2
+                        compdisplacement(i) = compdisplacement(i - 1) + compvelocity(i) / compsamplerate + (compvelocity(i - 1) - compvelocity(i)) / compsamplerate / 2
                     End If
                     If compvelocity(i) = compvelocity(i - 1) Then
                         compdisplacement(i) = compdisplacement(i - 1)
@@ -729,18 +729,18 @@ Module BMSFunctions
                 nextforce = nextforce - weight * 9.807
 
                 If nextforce > prevforce Then
-                    velocity(i) = velocity(i + 1) - prevforce / SampleRate / weight + (nextforce - prevforce) / SampleRate / weight / 2
+                    velocity(i) = velocity(i + 1) - prevforce / SampleRate / weight - (nextforce - prevforce) / SampleRate / weight / 2
                 Else
-                    velocity(i) = velocity(i + 1) - nextforce / SampleRate / weight + (prevforce - nextforce) / SampleRate / weight / 2
+                    velocity(i) = velocity(i + 1) - nextforce / SampleRate / weight - (prevforce - nextforce) / SampleRate / weight / 2
                 End If
-                If prevforce = nextforce Then
+                If prevforce = 0 And nextforce = 0 Then
                     velocity(i) = velocity(i + 1)
                 End If
 
                 If velocity(i) > velocity(i + 1) Then
-                    displacement(i) = displacement(i + 1) - velocity(i + 1) / SampleRate + (velocity(i) - velocity(i + 1)) / SampleRate / 2
+                    displacement(i) = displacement(i + 1) - velocity(i + 1) / SampleRate - (velocity(i) - velocity(i + 1)) / SampleRate / 2
                 Else
-                    displacement(i) = displacement(i + 1) - velocity(i) / SampleRate + (velocity(i + 1) - velocity(i)) / SampleRate / 2
+                    displacement(i) = displacement(i + 1) - velocity(i) / SampleRate - (velocity(i + 1) - velocity(i)) / SampleRate / 2
                 End If
                 If velocity(i) = velocity(i + 1) Then
                     displacement(i) = displacement(i + 1)
@@ -751,40 +751,40 @@ Module BMSFunctions
             Next
 
             If Comparison = True Then
-                compvelocity(SampleCount - 1) = 0.0
-                compdisplacement(SampleCount - 1) = 0.0
-                comppower(SampleCount - 1) = compforce(SampleCount - 1) * compvelocity(SampleCount - 1)
-                compacceleration(SampleCount - 1) = compforce(SampleCount - 1) / weight - 9.807
+                compvelocity(compsamplecount - 1) = 0.0
+                compdisplacement(compsamplecount - 1) = 0.0
+                comppower(compsamplecount - 1) = compforce(compsamplecount - 1) * compvelocity(compsamplecount - 1)
+                compacceleration(compsamplecount - 1) = compforce(compsamplecount - 1) / compweight - 9.807
 
                 'reverse integration
-                For i = SampleCount - 2 To 0 Step -1
+                For i = compsamplecount - 2 To 0 Step -1
 
                     prevforce = compforce(i)
                     nextforce = compforce(i + 1)
 
-                    prevforce = prevforce - weight * 9.807
-                    nextforce = nextforce - weight * 9.807
+                    prevforce = prevforce - compweight * 9.807
+                    nextforce = nextforce - compweight * 9.807
 
                     If nextforce > prevforce Then
-                        compvelocity(i) = compvelocity(i + 1) - prevforce / SampleRate / weight + (nextforce - prevforce) / SampleRate / weight / 2
+                        compvelocity(i) = compvelocity(i + 1) - prevforce / compsamplerate / compweight - (nextforce - prevforce) / compsamplerate / compweight / 2
                     Else
-                        compvelocity(i) = compvelocity(i + 1) - nextforce / SampleRate / weight + (prevforce - nextforce) / SampleRate / weight / 2
+                        compvelocity(i) = compvelocity(i + 1) - nextforce / compsamplerate / compweight - (prevforce - nextforce) / compsamplerate / compweight / 2
                     End If
-                    If prevforce = nextforce Then
+                    If prevforce = 0 And nextforce = 0 Then
                         compvelocity(i) = compvelocity(i + 1)
                     End If
 
                     If compvelocity(i) > compvelocity(i + 1) Then
-                        compdisplacement(i) = compdisplacement(i + 1) - compvelocity(i + 1) / SampleRate + (compvelocity(i) - compvelocity(i + 1)) / SampleRate / 2
+                        compdisplacement(i) = compdisplacement(i + 1) - compvelocity(i + 1) / compsamplerate - (compvelocity(i) - compvelocity(i + 1)) / compsamplerate / 2
                     Else
-                        compdisplacement(i) = compdisplacement(i + 1) - compvelocity(i) / SampleRate + (compvelocity(i + 1) - compvelocity(i)) / SampleRate / 2
+                        compdisplacement(i) = compdisplacement(i + 1) - compvelocity(i) / compsamplerate - (compvelocity(i + 1) - compvelocity(i)) / compsamplerate / 2
                     End If
                     If compvelocity(i) = compvelocity(i + 1) Then
                         compdisplacement(i) = compdisplacement(i + 1)
                     End If
 
                     comppower(i) = compforce(i) * compvelocity(i)
-                    compacceleration(i) = compforce(i) / weight - 9.807
+                    compacceleration(i) = compforce(i) / compweight - 9.807
                 Next
             End If
         Catch ex As Exception
@@ -852,9 +852,9 @@ Module BMSFunctions
                 velocity(i) = velocity(i - 1) + nextacceleration / SampleRate + (preacceleration - nextacceleration) / SampleRate / 2
             End If
             If velocity(i) >= velocity(i - 1) Then
-                displacement(i) = displacement(i - 1) + velocity(i) / SampleRate + (velocity(i) - velocity(i - 1)) / SampleRate / 2
+                displacement(i) = displacement(i - 1) + velocity(i - 1) / SampleRate + (velocity(i) - velocity(i - 1)) / SampleRate / 2
             Else
-                displacement(i) = displacement(i - 1) + velocity(i - 1) / SampleRate + (velocity(i - 1) - velocity(i)) / SampleRate / 2
+                displacement(i) = displacement(i - 1) + velocity(i) / SampleRate + (velocity(i - 1) - velocity(i)) / SampleRate / 2
             End If
         Next i
     End Sub
@@ -1100,7 +1100,7 @@ Module BMSFunctions
                                 MsgBox("A setup problem has been detected. The USB-231 data acquisition hardware is not in single ended mode. Run Instacal and change mode.", MsgBoxStyle.Critical, "Switch USB-231 mode to SingleEnded")
                             End If
 
-                            For ChannelNum = 0 To NumChannels 'Configure the Range for each channel
+                            For ChannelNum = 0 To NumChannels - 1 'Configure the Range for each channel
                                 ulStat = Daqboard.AChanInputMode(ChannelNum, AInputMode.SingleEnded)
                                 ulStat = Daqboard.BoardConfig.SetDacRange(ChannelNum, Range.Bip10Volts)
                             Next
@@ -1114,7 +1114,7 @@ Module BMSFunctions
                                 ReportStatus("USB-1808 Analog Input is Differential")
                             End If
 
-                            For ChannelNum = 0 To NumChannels 'Configure the Range for each channel
+                            For ChannelNum = 0 To NumChannels - 1 'Configure the Range for each channel
                                 ulStat = Daqboard.AChanInputMode(ChannelNum, AInputMode.Differential)
                                 ulStat = Daqboard.BoardConfig.SetDacRange(ChannelNum, Range.Uni5Volts)
                             Next
@@ -1128,7 +1128,7 @@ Module BMSFunctions
                                 ReportStatus("USB-1808X Analog Input is Differential")
                             End If
 
-                            For ChannelNum = 0 To NumChannels 'Configure the Range for each channel
+                            For ChannelNum = 0 To NumChannels - 1 'Configure the Range for each channel
                                 ulStat = Daqboard.AChanInputMode(ChannelNum, AInputMode.Differential)
                                 ulStat = Daqboard.BoardConfig.SetDacRange(ChannelNum, Range.Uni5Volts)
                             Next
@@ -1400,6 +1400,7 @@ MCCexit:
             Case 8
                 Dim XPV7CalFileExists = True
 
+                XPV7SerialNumber = SerialNumber.TrimEnd(" "c)
                 ReportStatus(vbCrLf & "XPV7 200 Hz interface serial number is: " & XPV7SerialNumber)
                 ReportStatus(vbCrLf & "Model: " & Trim(ModelNumber))
                 ReportStatus(vbCrLf & "Version: " & Trim(VersionNumber))
@@ -1411,7 +1412,6 @@ MCCexit:
                     SampleRate = XPV7MaxSampleRate
                 End If
 
-                XPV7SerialNumber = SerialNumber.TrimEnd(" "c)
             Case 9
 
             Case 10
@@ -1500,9 +1500,9 @@ MCCexit:
 
     ''' <summary>
     ''' Sends a brake level in percent to the XPV6+ or XPV7 and updates the status label. Returns 2
-    ''' on success, which is the value every caller tests for. A level equal to the previous request
-    ''' returns 2 without sending anything. olddty starts at 0, so a first call with 0 sends
-    ''' nothing.
+    ''' on success, which is the value every caller tests for. A level equal to the last one the
+    ''' device took returns 2 without sending anything. olddty starts at 0, so a first call with 0
+    ''' sends nothing.
     ''' </summary>
     Public Function SetBrake(ByVal brakeperc As Single) As Integer
         Static olddty As Single
@@ -1540,7 +1540,8 @@ MCCexit:
             End If
         End If
 
-        olddty = brakeperc
+        ' After a failure the level is unknown (-1), so the next request is always sent.
+        olddty = If(err = 2, brakeperc, -1)
 
         Return err
     End Function
@@ -1615,12 +1616,13 @@ MCCexit:
 
     ''' <summary>
     ''' Busy-waits on timeGetTime (milliseconds), blocking the calling thread. It returns only once
-    ''' more than msdelay ms have passed.
+    ''' more than msdelay ms have passed. The difference is taken modulo 2^32, as the counter wraps
+    ''' there.
     ''' </summary>
     Public Sub delay(ByVal msdelay As Long)
         lngStartTime = timeGetTime()
         Do
-        Loop Until timeGetTime() - lngStartTime > msdelay
+        Loop Until ((timeGetTime() - lngStartTime) And &HFFFFFFFFL) > msdelay
     End Sub
 
     Public Sub ChangeLanguage()
@@ -1742,6 +1744,13 @@ MCCexit:
                     MainForm.ButtonStartStop.Text = "停"
                 End If
 
+            Case "Thai"
+                If startorstop = "start" Then
+                    MainForm.ButtonStartStop.Text = "เริ่ม"
+                Else
+                    MainForm.ButtonStartStop.Text = "หยุด"
+                End If
+
         End Select
     End Sub
     ''' <summary>
@@ -1762,80 +1771,82 @@ MCCexit:
         Dim val As Object
 
         xlApp = CreateObject("Excel.Application")
-        xlBook = xlApp.Workbooks.Open(filename)
-        xlApp.Visible = False
-        xlSheet = xlApp.Workbooks(1).Worksheets(1)
-        xlSheet.Select()
-        val = xlSheet.Cells(1, 1).value
+        Try
+            xlBook = xlApp.Workbooks.Open(filename)
+            xlApp.Visible = False
+            xlSheet = xlApp.Workbooks(1).Worksheets(1)
+            xlSheet.Select()
+            val = xlSheet.Cells(1, 1).value
 
-        If val.Contains("ForceDecks") Then
-            ReportStatus("Confirm that " & filename & " is a ForceDecks raw data export file")
+            If val.Contains("ForceDecks") Then
+                ReportStatus("Confirm that " & filename & " is a ForceDecks raw data export file")
 
-            SubjectBodyMass = xlSheet.Cells(2, 2).value
-            SampleRate = xlSheet.Cells(3, 2).value
+                SubjectBodyMass = xlSheet.Cells(2, 2).value
+                SampleRate = xlSheet.Cells(3, 2).value
 
-            Dim dataptr As Integer = 0
-            If comparison Then
-                ' The loop body runs at least once and stops at the first empty cell in column B.
-                Do
-                    ' Row 9 is sample 0; at 1000 Hz, row 509 is at 0.5 s.
-                    comptimepoint(dataptr) = dataptr / SampleRate
-                    compforceleft(dataptr) = xlSheet.Cells(dataptr + 9, 2).value
-                    compforceright(dataptr) = xlSheet.Cells(dataptr + 9, 3).value
-                    compforceraw(dataptr) = compforceleft(dataptr) + compforceright(dataptr)
-                    ' Each side is split equally over two channels. CopyRawDataToArrays adds
-                    ' channels 1 + 2 and 3 + 4, so it rebuilds the same right and left totals.
-                    compforce1raw(dataptr) = compforceright(dataptr) / 2
-                    compforce2raw(dataptr) = compforceright(dataptr) / 2
-                    compforce3raw(dataptr) = compforceleft(dataptr) / 2
-                    compforce4raw(dataptr) = compforceleft(dataptr) / 2
+                Dim dataptr As Integer = 0
+                If comparison Then
+                    ' The loop body runs at least once and stops at the first empty cell in column B.
+                    Do
+                        ' Row 9 is sample 0; at 1000 Hz, row 509 is at 0.5 s.
+                        comptimepoint(dataptr) = dataptr / SampleRate
+                        compforceleft(dataptr) = xlSheet.Cells(dataptr + 9, 2).value
+                        compforceright(dataptr) = xlSheet.Cells(dataptr + 9, 3).value
+                        compforceraw(dataptr) = compforceleft(dataptr) + compforceright(dataptr)
+                        ' Each side is split equally over two channels. CopyRawDataToArrays adds
+                        ' channels 1 + 2 and 3 + 4, so it rebuilds the same right and left totals.
+                        compforce1raw(dataptr) = compforceright(dataptr) / 2
+                        compforce2raw(dataptr) = compforceright(dataptr) / 2
+                        compforce3raw(dataptr) = compforceleft(dataptr) / 2
+                        compforce4raw(dataptr) = compforceleft(dataptr) / 2
 
-                    ' forcemax and forcemin are only widened here, never reset, so they keep
-                    ' extremes from earlier data.
-                    If compforceraw(dataptr) > forcemax Then
-                        forcemax = compforceraw(dataptr)
-                    End If
-                    If compforceraw(dataptr) < forcemin Then
-                        forcemin = compforceraw(dataptr)
-                    End If
-                    dataptr = dataptr + 1
-                Loop Until xlSheet.Cells(dataptr + 9, 2).text = "" 'data ends when column 2 is empty
+                        ' forcemax and forcemin are only widened here, never reset, so they keep
+                        ' extremes from earlier data.
+                        If compforceraw(dataptr) > forcemax Then
+                            forcemax = compforceraw(dataptr)
+                        End If
+                        If compforceraw(dataptr) < forcemin Then
+                            forcemin = compforceraw(dataptr)
+                        End If
+                        dataptr = dataptr + 1
+                    Loop Until xlSheet.Cells(dataptr + 9, 2).text = "" 'data ends when column 2 is empty
+                Else
+                    Do
+                        timepoint(dataptr) = dataptr / SampleRate
+                        forceleft(dataptr) = xlSheet.Cells(dataptr + 9, 2).value
+                        forceright(dataptr) = xlSheet.Cells(dataptr + 9, 3).value
+                        forceraw(dataptr) = forceleft(dataptr) + forceright(dataptr)
+                        force1raw(dataptr) = forceright(dataptr) / 2
+                        force2raw(dataptr) = forceright(dataptr) / 2
+                        force3raw(dataptr) = forceleft(dataptr) / 2
+                        force4raw(dataptr) = forceleft(dataptr) / 2
+
+                        If forceraw(dataptr) > forcemax Then
+                            forcemax = forceraw(dataptr)
+                        End If
+                        If forceraw(dataptr) < forcemin Then
+                            forcemin = forceraw(dataptr)
+                        End If
+                        dataptr = dataptr + 1
+                    Loop Until xlSheet.Cells(dataptr + 9, 2).text = "" 'data ends when column 2 is empty
+                End If
+
+                ' Both counts are set, whichever data set was loaded.
+                SampleCount = dataptr
+                compsamplecount = dataptr
+                demosamplecount = SampleCount
+
             Else
-                Do
-                    timepoint(dataptr) = dataptr / SampleRate
-                    forceleft(dataptr) = xlSheet.Cells(dataptr + 9, 2).value
-                    forceright(dataptr) = xlSheet.Cells(dataptr + 9, 3).value
-                    forceraw(dataptr) = forceleft(dataptr) + forceright(dataptr)
-                    force1raw(dataptr) = forceright(dataptr) / 2
-                    force2raw(dataptr) = forceright(dataptr) / 2
-                    force3raw(dataptr) = forceleft(dataptr) / 2
-                    force4raw(dataptr) = forceleft(dataptr) / 2
-
-                    If forceraw(dataptr) > forcemax Then
-                        forcemax = forceraw(dataptr)
-                    End If
-                    If forceraw(dataptr) < forcemin Then
-                        forcemin = forceraw(dataptr)
-                    End If
-                    dataptr = dataptr + 1
-                Loop Until xlSheet.Cells(dataptr + 9, 2).text = "" 'data ends when column 2 is empty
+                ReportStatus(filename & " is NOT a ForceDecks raw data export file")
             End If
-
-            ' Both counts are set, whichever data set was loaded.
-            SampleCount = dataptr
-            compsamplecount = dataptr
-            demosamplecount = SampleCount
-
-        Else
-            ReportStatus(filename & " is NOT a ForceDecks raw data export file")
-        End If
-        ' The workbook is closed and Excel quit on both the match and no-match paths, so no hidden
-        ' instance is left from a normal run.
-        xlBook.Close()
-        xlApp.usercontrol = True
-        xlApp.quit()
-
-        MainForm.Cursor = System.Windows.Forms.Cursors.Default
+        Finally
+            ' The workbook is closed and Excel quit on both the match and no-match paths, and when
+            ' reading fails, so no hidden instance is left.
+            If xlBook IsNot Nothing Then xlBook.Close()
+            xlApp.usercontrol = True
+            xlApp.quit()
+            MainForm.Cursor = System.Windows.Forms.Cursors.Default
+        End Try
 
     End Sub
 End Module

@@ -26,7 +26,7 @@ Module ExcelFunctions
             CloseExcelSquadFile()
             MainForm.LabelSquadFileName.Text = FileNameOnly(SquadFileName)
             ' Selects the first athlete so a subject is always chosen after loading.
-            MainForm.ListBoxSquad.SelectedIndex = 0
+            If MainForm.ListBoxSquad.Items.Count > 0 Then MainForm.ListBoxSquad.SelectedIndex = 0
             count = 0
             MainForm.LabelMessage.Text = Athlete(count + 1).PlayerID + " " + Athlete(count + 1).Firstname + " " + Athlete(count + 1).Surname
             SquadLoaded = True
@@ -339,6 +339,7 @@ Module ExcelFunctions
         Exit Function
 
 errorhandler:  ReportStatus("Error opening squad file: " + SquadFileName)
+        If xlSquad IsNot Nothing AndAlso Not TypeOf xlSquad Is String Then xlSquad.Quit()
         xlSquad = ""
         On Error GoTo 0
         OpenExcelSquadFile = False
@@ -411,6 +412,7 @@ errorhandler:  ReportStatus("Error opening squad file: " + SquadFileName)
         On Error Resume Next
         xla = CreateObject("Excel.Application")
         Version = xla.version
+        xla.Quit()
         xla = Nothing
 
         ReportExcelVersion = Version

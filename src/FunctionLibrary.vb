@@ -13,7 +13,7 @@ Module FunctionLibrary
             Select Case MsgBox("There is a problem opening the file: " & BMSDeclares.AppDataFolder & "BMSSystemStatus.txt" & " - Do you want to search for this file manually?", MsgBoxStyle.YesNo)
                 Case MsgBoxResult.Yes
                     If MainForm.OpenFileDialogSystem.ShowDialog = DialogResult.OK Then
-                        BMSDeclares.AppDataFolder = MainForm.OpenFileDialogSystem.InitialDirectory
+                        BMSDeclares.AppDataFolder = PathOnly(MainForm.OpenFileDialogSystem.FileName) + "\"
                     End If
             End Select
         End Try
@@ -29,11 +29,12 @@ Module FunctionLibrary
     End Function
 
     Public Function PathOnly(ByVal fname As String) As String
+        ' Everything before the last \ or /; "" for a name with neither.
         Dim i As Integer
         Do
             i = i + 1
-        Loop While InStr(i, fname, "\") <> 0
-        Return Left(fname, i - 2)
+        Loop While InStr(i, fname, "\") <> 0 Or InStr(i, fname, "/") <> 0
+        Return Left(fname, Math.Max(i - 2, 0))
     End Function
 
     ''' <summary>

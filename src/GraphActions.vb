@@ -31,8 +31,10 @@ Public Class GraphActions
         ' Determine left and right x axis indecies
         LeftIndex = MainForm.TChartBMS.Axes.Bottom.Minimum * SampleRate
         ' Axis limits are read as seconds. Assigning to Integer rounds to the nearest index, so
-        ' 0.25 s at 2000 samples/s gives index 500.
+        ' 0.25 s at 2000 samples/s gives index 500. On a velocity base the limits are velocities,
+        ' and the whole trial is shown, so all of it is taken.
         RightIndex = MainForm.TChartBMS.Axes.Bottom.Maximum * SampleRate
+        If graphvelocitybased Then LeftIndex = 0 : RightIndex = SampleCount - 1
 
         ' Both ends are included, so every array read below must hold index RightIndex.
         For j = LeftIndex To RightIndex
@@ -172,6 +174,8 @@ Public Class GraphActions
         ' Determine left and right x axis indecies
         LeftIndex = MainForm.TChartBMS.Axes.Bottom.Minimum * SampleRate
         RightIndex = MainForm.TChartBMS.Axes.Bottom.Maximum * SampleRate
+        ' On a velocity base the whole trial is shown, so all SampleCount samples are kept.
+        If graphvelocitybased Then LeftIndex = 0 : RightIndex = SampleCount
         CropTrial(LeftIndex, RightIndex)
 
         MainForm.TChartBMS.Axes.Bottom.Minimum = 0

@@ -271,9 +271,9 @@ Public Class XPVn_Support
         If PreProg And OptionList(15) Then IsDeviceAnXPV8 = True
     End Function
 
-    'This function checks if the device is anything that else that is unrecognised.
+    'This function checks if the device is any of the known ones.
     Public Function IsAnyKnownDeviceConnected() As Boolean
-        IsAnyKnownDeviceConnected = Not (IsDeviceAnXPV6()) Or Not (IsDeviceAnXPV7()) Or Not (IsDeviceAnXPV8())
+        IsAnyKnownDeviceConnected = IsDeviceAnXPV6() Or IsDeviceAnXPV7() Or IsDeviceAnXPV8()
     End Function
 
     'This function checks if an XPV6 is connected.
@@ -359,8 +359,8 @@ Public Class XPVn_Support
             If Flag Then StopCommand = Chr(200)
 
             If Not Flag Then StopCommand = Chr(201)
+            StartCommand = Chr(200)
         End If
-        StartCommand = Chr(200)
         Return OnStartDataFlow
     End Function
 
@@ -1443,7 +1443,7 @@ Public Class XPVn_Support
             If CurIndex - LastIndex = SampleRate Then
 
                 'This interrupt occurs every second and updates the run time.
-                RelativeRun = CInt(timeGetTime() - StartRun)
+                RelativeRun = CInt((timeGetTime() - StartRun) And &HFFFFFFFFL)
                 'Update the last index at the top of the second.
                 LastIndex = CurIndex
                 'Indicate any change in the communications rate.
@@ -1847,7 +1847,7 @@ Public Class XPVn_Support
         Next
 
         'Check if there has been any unknown packet errors.
-        If PacketData(11) <> "" Then
+        If UnknownErrors <> 0 Then
             AnyBadData = True
         End If
     End Function
@@ -1941,15 +1941,14 @@ Public Class XPVn_Support
                             'If the Information process fails then repeat the system description
                             'command and return to this function.
                             Call XPVn(255, DeviceBaudRate)
-                        End If
-                        'Check that the PCB options have been read.
-                        If PCB_Options = "" Then
+                            'Check that the PCB options have been read.
+                        ElseIf PCB_Options = "" Then
                             'If not then send the command again.
                             Call XPVn(255, DeviceBaudRate)
+                        Else
+                            'Read the calibration information from the device.
+                            Call XPVn(20, DeviceBaudRate)
                         End If
-
-                        'Read the calibration information from the device.
-                        Call XPVn(20, DeviceBaudRate)
                     End If
                 End If
 
@@ -2001,8 +2000,9 @@ Public Class XPVn_Support
 
                 'If the initialisation procedure is not complete then request
                 'the system information again.
-                If Not ExecutingInitialisation Then
-                    ' The request is repeated unless an initialisation is under way. After more
+                If Not ExecutingInitialisation And Read_Function = 10 Then
+                    ' The request is repeated unless an initialisation is under way or this pass
+                    ' has already sent a command (a reset clears the flag). After more
                     ' than three attempts the port is closed and TryNewDevice moves to the next
                     ' rate, and its &HFF reset runs ResetDeviceFlags, which sets the counter back
                     ' to zero.
@@ -2838,9 +2838,10 @@ Public Class XPVn_Support
             End If
         End If
 
-        ' For function 90 the second argument carries the analogue output value rather than a data
-        ' rate. That is why the port is not reopened with it and DeviceBaudRate is left alone.
-        If Function_Type <> 90 Then
+        ' For function 90 and the XPV6 codes &HC0 to &HCE the second argument carries the command's
+        ' data rather than a data rate. That is why the port is not reopened with it and
+        ' DeviceBaudRate is left alone.
+        If Function_Type <> 90 And Not (Function_Type >= &HC0 And Function_Type < &HCF) Then
             'Open the USB device at the specified data rate.
             Call Open_USB_Device(LocalBaudRate)
             'Change to the baud rate that has been selected.
@@ -3953,7 +3954,7 @@ Public Class XPVn_Support
         If (TestByte > 122) Then Exit Function
 
         If TestByte > 64 Then TestByte -= 7
-        If TestByte > 97 Then TestByte -= 6
+        If TestByte > 83 Then TestByte -= 6
 
         Select Case TestByte
             Case 50
@@ -4098,7 +4099,7 @@ Public Class XPVn_Support
     Private Function GetXPV6SerialNumber(ByVal Strng As String) As String
         ' Two ID bytes are printed in hex and one as three decimal digits, so &H12, &H34 and 5
         ' give "1234005". That is the seven-digit form MakeValueFromSerialNumber splits 2 + 2 + 3.
-        GetXPV6SerialNumber = Hex(Asc(Strng.Substring(2, 1))) & Hex(Asc(Strng.Substring(3, 1))) & _
+        GetXPV6SerialNumber = Right("0" & Hex(Asc(Strng.Substring(2, 1))), 2) & Right("0" & Hex(Asc(Strng.Substring(3, 1))), 2) & _
             Format(Val(Asc(Strng.Substring(4, 1))), "000")
     End Function
 

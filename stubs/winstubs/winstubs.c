@@ -139,9 +139,9 @@ int32_t WritePrivateProfileStringW(const char *app, const char *key, const char 
     return fclose(out) == 0;
 }
 
-int64_t timeGetTime(void)
+uint32_t timeGetTime(void)
 {
     struct timespec ts;
     clock_gettime(CLOCK_MONOTONIC, &ts);
-    return (int64_t)ts.tv_sec * 1000 + ts.tv_nsec / 1000000;
+    return (uint32_t)((int64_t)ts.tv_sec * 1000 + ts.tv_nsec / 1000000);
 }

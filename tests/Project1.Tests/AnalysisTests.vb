@@ -2,7 +2,7 @@
 Public Class AnalysisTests
 
     <Fact>
-    Public Sub CalcFromForce_StandingStillAtBodyWeight_DoesNotMove()
+    Public Sub CalcFromForce_StandingStillAtBodyWeight_DoesNotMove_ASteadyPushMovesHalfATSquared()
         Ui.Run(Sub()
                    SampleCount = 2000 : weight = 70
                    For i = 0 To SampleCount - 1
@@ -14,6 +14,13 @@ Public Class AnalysisTests
                        Assert.InRange(displacement(i), -0.000001F, 0.000001F)
                        Assert.InRange(acceleration(i), -0.001F, 0.001F)
                    Next
+
+                   For i = 0 To SampleCount - 1
+                       force(i) = 70 * (9.807 + 1)                                  ' 1 m/s² from rest
+                   Next
+                   CalcFromForce()
+                   Assert.InRange(velocity(1000), 0.9999F, 1.0001F)
+                   Assert.InRange(displacement(1000), 0.4998F, 0.5002F)
                End Sub)
     End Sub
 

@@ -60,6 +60,14 @@ Public Class DashboardTests
                        Assert.Equal({"Jump Height", Format(maxdis, "0.000"), "m"}, grid.Rows(1).Cells.Cast(Of DataGridViewCell).Select(Function(c) CStr(c.Value)))
                        Assert.Equal({"Peak Force", Format(peakforce, "000"), "N"}, grid.Rows(5).Cells.Cast(Of DataGridViewCell).Select(Function(c) CStr(c.Value)))
                        Assert.Equal("Lee", coach.LabelLastName.Text)
+
+                       For i = 0 To SampleCount - 1                                  ' left side 60 %, right 40 %
+                           forceleft(i) = 0.6F * force(i) : forceright(i) = 0.4F * force(i)
+                       Next
+                       coach.PlotForce()
+                       Dim symmetry = coach.TChartSymmetry.Axes.Bottom
+                       Assert.InRange(symmetry.Minimum, -0.2 * peakforce - 1, -0.2 * peakforce + 1)
+                       Assert.Equal(-symmetry.Minimum, symmetry.Maximum)
                    Finally
                        HideCoach()
                    End Try
@@ -84,6 +92,14 @@ Public Class DashboardTests
                        coach.ListBoxFeedback.SelectedItem = "Peak Force" ' rebuilt against 2000 N
                        Assert.Equal("RGR", Bars())
                        Assert.Equal("Peak Force", feedbackvariable)
+
+                       ShowCoach("Min Velocity", "0.5")
+                       minvel = -1.2F : Rep(2.5, 1500)                   ' below the target: green, as the rebuild shows it
+                       minvel = 0.8F : Rep(2.5, 1500)
+                       Assert.Equal("GR", Bars())
+                       coach.ListBoxFeedback.SelectedItem = "Peak Force"
+                       coach.ListBoxFeedback.SelectedItem = "Min Velocity"
+                       Assert.Equal("GR", Bars())
                    Finally
                        HideCoach()
                    End Try
@@ -121,6 +137,17 @@ Public Class DashboardTests
                    Finally
                        HideCoach()
                    End Try
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub VariableDisplay_PlacesEachTileWhereAsked()
+        Ui.Run(Sub()
+                   Dim panel = App.Forms.BMSCoach.PanelVariables
+                   App.Forms.BMSCoach.VariableDisplay("Jump Height", "m", 0.45, 10, 20)
+                   App.Forms.BMSCoach.VariableDisplay("Peak Force", "N", 2100, 90, 20)
+                   Assert.Equal(New Point(10, 20), panel.Controls(panel.Controls.Count - 2).Location)
+                   Assert.Equal(New Point(90, 20), panel.Controls(panel.Controls.Count - 1).Location)
                End Sub)
     End Sub
 

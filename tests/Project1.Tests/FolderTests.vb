@@ -22,4 +22,13 @@ Public Class FolderTests
                    Assert.Contains("MediaFolder NOT found", Ui.StatusLog())
                End Sub)
     End Sub
+
+    <Fact>
+    Public Sub PathOnly_DropsTheFileName_EmptyWithoutAFolder()
+        Ui.Run(Sub()
+                   Assert.Equal("C:\Users\Public", PathOnly("C:\Users\Public\BMSLicense.enc"))
+                   Assert.Equal("/srv/bms", PathOnly("/srv/bms/BMSLicense.enc"))
+                   Assert.Equal("", PathOnly("BMSLicense.enc"))
+               End Sub)
+    End Sub
 End Class

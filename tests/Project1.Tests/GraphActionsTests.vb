@@ -59,6 +59,15 @@ Public Class GraphActionsTests
                        Dim xs = App.Forms.MainForm.FastLineForce.XValues
                        Assert.Equal(SampleCount, xs.Count)
                        Assert.Equal(velocity.Take(SampleCount).Select(Function(v) CDbl(v)), Enumerable.Range(0, xs.Count).Select(Function(i) xs(i)))
+
+                       Dim count = SampleCount                                   ' copy and crop take the whole trial, in time
+                       actions.ButtonCopyGraphData.PerformClick()
+                       Dim lines = Clipboard.GetText().Split({vbNewLine}, StringSplitOptions.RemoveEmptyEntries)
+                       Assert.Equal(count + 1, lines.Length)
+                       Assert.StartsWith("0.000 ", lines(1))
+                       Ui.Accept = True
+                       actions.ButtonCropData.PerformClick()
+                       Assert.Equal(count, SampleCount)
                    Finally
                        actions.RadioButtonGraphTimeBase.Checked = True
                        actions.Close()

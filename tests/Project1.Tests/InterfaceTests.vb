@@ -33,7 +33,7 @@ Public Class InterfaceTests
     End Sub
 
     <Fact>
-    Public Sub SetBrake_WithoutInterface_ReportsOffOrError_SameLevelSendsNothing()
+    Public Sub SetBrake_WithoutInterface_ReportsOffOrError_AFailedLevelIsSentAgain()
         Ui.Run(Sub()
                    XPV6PlusInterface = False : XPV7Interface = False
                    Dim label = App.Forms.BrakeControl.LabelBrakeStatus
@@ -41,8 +41,8 @@ Public Class InterfaceTests
                    Assert.Equal("Brake Error", label.Text)
                    Assert.Equal(Color.Red, label.ForeColor)
                    label.Text = ""
-                   Assert.Equal(2, SetBrake(37.5))
-                   Assert.Equal("", label.Text)
+                   Assert.Equal(0, SetBrake(37.5))
+                   Assert.Equal("Brake Error", label.Text)
                    Assert.Equal(0, SetBrake(0))
                    Assert.Equal("Brake OFF", label.Text)
                    Assert.Empty(Ui.Dismissed)
@@ -122,6 +122,57 @@ Public Class InterfaceTests
                    Assert.Equal(b, {Channel1(1), Channel2(1), Channel3(1), Channel4(1), Channel5(1), Channel6(1)}.Select(Function(v) CInt(v)))
                    Assert.Equal(2, CurIndex)
                    Assert.Equal(1, TotalBadChecksumCount)
+
+                   xpv.Purge(5)
+                   ReadBlock = "H" & LongPacket(a) & LongPacket(b)
+                   xpv.ParseOnFly(8, False, False, False, status)
+                   Assert.False(xpv.AnyBadData())                           ' good packets only
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub DeviceCommands_NoDeviceIsNoKnownDevice_DataIsNoRate_XPV7KeepsItsStart()
+        Ui.Run(Sub()
+                   Dim xpv As New XPVn_Support
+                   Try
+                       xpv.ResetDeviceFlags()
+                       Assert.False(xpv.IsAnyKnownDeviceConnected())
+                       Assert.Equal("", xpv.StartDataFlow())
+
+                       DeviceBaudRate = 115000
+                       xpv.XPVn(&HC3, 25)                                   ' an XPV6 buzzer time, not a rate
+                       Assert.Equal(115000, DeviceBaudRate)
+
+                       PreProg = True : StartCommand = "start7"               ' an XPV7
+                       Assert.False(xpv.OnStartDataFlow(True))
+                       Assert.Equal("start7", StartCommand)
+                   Finally
+                       xpv.ResetDeviceFlags()
+                       App.Forms.MainForm.USB_Read_Delay.Enabled = False
+                   End Try
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ServiceUSBReadDelay_BadSystemInfoResets_XPV6SerialKeepsTwoDigitsAByte()
+        Ui.Run(Sub()
+                   Dim xpv As New XPVn_Support
+                   Try
+                       xpv.ResetDeviceFlags()
+                       DeviceBaudRate = 1000000 : Read_Function = 10               ' a system information request
+                       ReadBlock = "GARBLED,reply"
+                       xpv.ServiceUSBReadDelay()
+                       Assert.Equal(&HFF, Read_Function)                     ' the reset is what runs next
+
+                       xpv.ResetDeviceFlags()
+                       DeviceBaudRate = 115000 : Read_Function = 10
+                       ReadBlock = Chr(223) & Chr(&H31) & Chr(5) & Chr(&H34) & Chr(7)
+                       xpv.ServiceUSBReadDelay()
+                       Assert.Equal("0534007", SerialNumber)
+                   Finally
+                       xpv.ResetDeviceFlags()
+                       App.Forms.MainForm.USB_Read_Delay.Enabled = False
+                   End Try
                End Sub)
     End Sub
 End Class

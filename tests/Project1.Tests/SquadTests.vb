@@ -55,6 +55,22 @@ Public Class SquadTests
     End Sub
 
     <Fact>
+    Public Sub OpenSquadFile_HeadingsOnlyListsNobody_NoSpreadsheetKeepsTheList()
+        Ui.Run(Sub()
+                   Dim list = App.Forms.MainForm.ListBoxSquad
+                   Xlsx.Write(Ui.Temp & "Empty.xlsx", {New Object() {"ID", "First name", "Surname", "Body mass", "Height", "Picture"}})
+                   OpenSquadFile(Ui.Temp & "Empty.xlsx")
+                   Assert.Equal(0, list.Items.Count)
+
+                   OpenSquadFile(MakeSquad())
+                   File.WriteAllText(Ui.Temp & "Notes.xlsx", "not a spreadsheet")
+                   OpenSquadFile(Ui.Temp & "Notes.xlsx")
+                   Assert.Equal(3, list.Items.Count)
+                   Assert.Contains("Error opening squad file: " & Ui.Temp & "Notes.xlsx", Ui.StatusLog())
+               End Sub)
+    End Sub
+
+    <Fact>
     Public Sub SearchPlaceholder_DoesNotSearch()
         Ui.Run(Sub()
                    MakeSquad()

@@ -40,12 +40,15 @@ Public Class TrialTests
         Ui.Run(Sub()
                    Xlsx.Write(Ui.Temp & "other.xlsx", {New Object() {"Squad list"}, New Object() {"mass", 70}, New Object() {"rate", 1000}})
                    File.WriteAllText(Ui.Temp & "other.txt", "not a trial")
-                   For Each name In {"other.xlsx", "other.txt"}
+                   Xlsx.Write(Ui.Temp & "text.xlsx", {New Object() {"ForceDecks raw data export"}, New Object() {"mass", 70}, New Object() {"rate", 1000},
+                              New Object() {"-"}, New Object() {"-"}, New Object() {"-"}, New Object() {"-"}, New Object() {"-"}, New Object() {0, "abc", 300}})
+                   For Each name In {"other.xlsx", "other.txt", "text.xlsx"}
                        SampleCount = 5
                        filename = Ui.Temp & name
                        App.Forms.MainForm.OpenDataFile(False)
                        Assert.Equal(0, SampleCount)
                        Assert.Equal("No trial data in " & FileNameOnly(filename), App.Forms.MainForm.LabelMessage.Text)
+                       Assert.Equal(Cursors.Default, App.Forms.MainForm.Cursor)
                    Next
                    Assert.Contains(Ui.Temp & "other.xlsx is NOT a ForceDecks raw data export file", Ui.StatusLog())
                    Assert.Contains(Ui.Temp & "other.txt is NOT a BMS trial file", Ui.StatusLog())
@@ -67,6 +70,7 @@ Public Class TrialTests
                    Assert.Equal(1000, SampleRate)
                    Assert.Equal(jump.Force.Count, SampleCount)
                    Assert.Equal(compsamplecount, App.Forms.MainForm.FastLineCompLeftForce.Count)
+                   Assert.InRange(compvelocity.Max(), 0.98 * peakvel, 1.02 * peakvel)     ' the same jump, at its own rate
                    Comparison = False
                End Sub)
     End Sub
