@@ -64,15 +64,15 @@ Partial Public Class BMSCoach
     ''' adds one bar per new rep, or rebuilds every bar when NewGraph is set.
     ''' </summary>
     Public Sub UpdateDashboard()
-        Dim rat As Double
-        Dim balboatit As String
+        Dim ratio As Double
+        Dim measure As String
 
         If Not showfeedback Then Exit Sub
 
-        balboatit = ""
+        measure = ""
 
         If Not (ListBoxFeedback.SelectedItem Is Nothing) Then
-            balboatit = ListBoxFeedback.SelectedItem.ToString()
+            measure = ListBoxFeedback.SelectedItem.ToString()
         End If
 
         ' Leaves before touching any label while calmode is nonzero or the form is hidden.
@@ -81,7 +81,7 @@ Partial Public Class BMSCoach
         LabelCount.Text = Str(reps)
 
         ' If nothing is selected, no case matches and LabelValue keeps its previous text.
-        Select Case balboatit
+        Select Case measure
             Case "Peak Height"
                 LabelValue.Text = Format(MaxHt(reps), "0.000")
                 TChartFeedback.Axes.Left.Title.Text = "Distance (m)"
@@ -105,18 +105,18 @@ Partial Public Class BMSCoach
 
         ' The ratio is taken from the formatted text, so rounding applies first. For example, a
         ' force of 1234.6 becomes "1235" and a height of 0.4504 becomes "0.450". A value of 0
-        ' leaves rat at 0. A target of 0 or non-numeric text makes the ratio infinite, which
+        ' leaves ratio at 0. A target of 0 or non-numeric text makes the ratio infinite, which
         ' counts as at or above target.
         If Val(LabelValue.Text) <> 0 Then
-            rat = Val((LabelValue.Text)) / Val((TextBoxTarget.Text))
+            ratio = Val((LabelValue.Text)) / Val((TextBoxTarget.Text))
         End If
 
         ' For example, 0.450 against a target of 0.500 gives 0.9, which is shown in salmon. Min
         ' measures are judged as the rebuild below judges them: only a value below the target is
         ' on target.
-        LabelRatio.Text = Format(rat, "0.0")
+        LabelRatio.Text = Format(ratio, "0.0")
         Dim crossedover As Boolean
-        If If(balboatit.StartsWith("Min"), Val(LabelValue.Text) < Val(TextBoxTarget.Text), rat >= 1) Then
+        If If(measure.StartsWith("Min"), Val(LabelValue.Text) < Val(TextBoxTarget.Text), ratio >= 1) Then
             crossedover = True
             LabelRatio.ForeColor = Color.LightGreen
         Else
@@ -159,7 +159,7 @@ Partial Public Class BMSCoach
             ' the target recolours earlier bars.
             Bar1.Clear()
             LineTarget.Clear()
-            Select Case balboatit
+            Select Case measure
                 Case "Peak Height"
                     Dim n As Integer
                     For n = 1 To reps

@@ -7,9 +7,9 @@ Partial Public Class BMSCoach
         Dim count As Integer = PublicStorage.SampleCount
         If count < 10 Then count = 10
         Dim s As Long
-        Dim maxatrialstart As Single
+        Dim maxforce As Single
 
-        maxatrialstart = 0
+        maxforce = 0
         ''''''''''''''''''''''    FORCEVSTIME GRAPH    ''''''''''''''''''''''
 
         FastLineCoachForce.YValues.Order = Steema.TeeChart.Styles.ValueListOrder.None
@@ -33,14 +33,14 @@ Partial Public Class BMSCoach
             ' Starts at index 1 and runs to the last sample, as the symmetry loop below does. With
             ' 10 samples, samples 1 to 9 are drawn and the time axis ends at timepoint(9).
             For s = 1 To count - 1
-                If maxatrialstart < force(s) Then maxatrialstart = force(s)
+                If maxforce < force(s) Then maxforce = force(s)
                 Me.FastLineCoachForce.Add(timepoint(s), force(s))
                 Me.LineLeftForce.Add(timepoint(s), forceleft(s))
                 Me.LineRightForce.Add(timepoint(s), forceright(s))
             Next s
             ' The axis is scaled to the peak total force, and the floor is pinned at 0, so
             ' negative forces fall below the visible range.
-            TChartForceGraph.Axes.Left.Maximum = maxatrialstart
+            TChartForceGraph.Axes.Left.Maximum = maxforce
             TChartForceGraph.Axes.Left.Minimum = 0
             TChartForceGraph.Axes.Bottom.Maximum = timepoint(count - 1)
             TChartForceGraph.Axes.Bottom.Minimum = 0
@@ -256,11 +256,8 @@ Partial Public Class BMSCoach
         AddValueToGrid("Symmetry Min Force", "N/N:", minforceleft / minforceright)
     End Sub
 
-    ''' <summary>
-    ''' Cells fill grid columns by position, whatever the parameter names say.
-    ''' </summary>
-    Private Sub AddTrialToGrid(ID As String, Name As String, Trial As String)
-        Dim row() As String = {ID, Name, Trial}
+    Private Sub AddTrialToGrid(Name As String, ID As String, Trial As String)
+        Dim row() As String = {Name, ID, Trial}
         DataGridMeasures.Rows.Add(row)
         DataGridMeasures.CurrentRow.DefaultCellStyle.ForeColor = Color.Yellow
     End Sub

@@ -72,18 +72,18 @@ Public Class XPVn_Support
 
     'This function enables and disables the A/D channels that can be used in
     'devices from the XPV7 onwards.
-    Public Function SetADChennelFlags(ByVal EnableFlags As Integer) As Integer
+    Public Function SetADChannelFlags(ByVal EnableFlags As Integer) As Integer
         'Trim any extra bits from this status.
         EnableFlags = EnableFlags And &HF
         ' &HF0 is the failure value. A successful result is masked to 0..&HF, so the two can never
         ' be confused.
-        SetADChennelFlags = &HF0
+        SetADChannelFlags = &HF0
 
         'Check that an XPV6 is the connected device.
         If Not IsXPV6Function() Then Exit Function
 
         'Return the new XPV6 channel status.
-        SetADChennelFlags = EnableFlags
+        SetADChannelFlags = EnableFlags
         XPV6ADChannelFlags = EnableFlags
     End Function
 
@@ -1462,14 +1462,14 @@ Public Class XPVn_Support
     End Sub
 
     'This function tests the data to check that it falls within the correct range.
-    Public Function DataClamp(ByVal InputlData As Integer, ByVal MinData As Integer, _
+    Public Function DataClamp(ByVal InputData As Integer, ByVal MinData As Integer, _
         ByVal MaxData As Integer) As Integer
         'Clamps data between the minimum and the maximum.
-        DataClamp = InputlData
+        DataClamp = InputData
         ' MinData is applied last, so if MinData exceeds MaxData the result is MinData;
         ' DataClamp(5, 10, 0) returns 10.
-        If InputlData > MaxData Then DataClamp = MaxData
-        If InputlData < MinData Then DataClamp = MinData
+        If InputData > MaxData Then DataClamp = MaxData
+        If InputData < MinData Then DataClamp = MinData
     End Function
 
     Public Sub ClearCurrentSample(ByVal LocalIndex As Integer)
