@@ -75,8 +75,8 @@ Partial Public Class BMSCoach
             measure = ListBoxFeedback.SelectedItem.ToString()
         End If
 
-        ' Leaves before touching any label while calmode is nonzero or the form is hidden.
-        If calmode <> 0 Or Not Me.Visible Then Exit Sub
+        ' Leaves before touching any label during a calibration mode or while the form is hidden.
+        If calmode <> datacollect Or Not Me.Visible Then Exit Sub
         ' Str puts a leading space before a positive number, and Val reads past it below.
         LabelCount.Text = Str(reps)
 

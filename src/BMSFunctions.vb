@@ -449,7 +449,7 @@ Module BMSFunctions
             ' cutoff is raised first: a requested 15 Hz becomes about 18.7 Hz.
             Fc = Fc / 0.802   'correct for cut off frequency
 
-            K = Tan(3.141592654 * Fc / Fs)
+            K = Tan(PI * Fc / Fs)
             Root = Sqrt(2) * K
             KSquared = K * K
             ' The feed-forward coefficients are a, 2a and a; d and e weight the two previous

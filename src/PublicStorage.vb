@@ -145,15 +145,15 @@ Module PublicStorage
     Public NewBufferLength As Integer
     Public OldBufferLength As Integer
     Public RxData As String
-    Public Channel1(64000) As UInteger
-    Public Channel2(64000) As UInteger
-    Public Channel3(64000) As UInteger
-    Public Channel4(64000) As UInteger
-    Public Channel5(64000) As UInteger
-    Public Channel6(64000) As UInteger
-    Public Channel7(64000) As UInteger
-    Public Channel8(64000) As UInteger
-    Public Tachosample(64000) As UInteger
+    Public Channel1(samplemax) As UInteger
+    Public Channel2(samplemax) As UInteger
+    Public Channel3(samplemax) As UInteger
+    Public Channel4(samplemax) As UInteger
+    Public Channel5(samplemax) As UInteger
+    Public Channel6(samplemax) As UInteger
+    Public Channel7(samplemax) As UInteger
+    Public Channel8(samplemax) As UInteger
+    Public Tachosample(samplemax) As UInteger
     Public SavedCh1 As UInteger
     Public SavedCh2 As UInteger
     Public SavedCh3 As UInteger

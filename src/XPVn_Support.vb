@@ -54,7 +54,7 @@ Public Class XPVn_Support
         'If the number of samples requested was zero...
         If Samples = 0 Then
             'Send 204 and 0 to the device.
-            USB_write(Chr(204) & vbNullChar)
+            USB_write(Chr(XPadfreq) & vbNullChar)
         Else
             'Set the local variable to 1000 divided by the number of samples.
             Dim LocalByte As Integer = 1000 \ Samples
@@ -63,7 +63,7 @@ Public Class XPVn_Support
             'If the number of samples is greater than 255 then change it to 255.
             If LocalByte > 255 Then LocalByte = 255
             'Send 204 and the correct sample rate to the device.
-            USB_write(Chr(204) & Chr(LocalByte))
+            USB_write(Chr(XPadfreq) & Chr(LocalByte))
         End If
         'Set the ADC sample rate independently of the device to 500/S.
         'This is all that this function can do for the XPV6.
@@ -133,7 +133,7 @@ Public Class XPVn_Support
         'If the connection fails then return "False".
         If Not SetBuzzerOnAutoOff Then Exit Function
 
-        XPVn(&HC6, 0)
+        XPVn(XPBuzzer, 0)
         ' The device ends this beep by itself, so the stored state is set to off straight away.
         XPV6LastBuzzerState = False
     End Function
@@ -329,8 +329,8 @@ Public Class XPVn_Support
 
             'Chr(205) sets the XPV6 auto detect and auto start to enabled.
             'We must disable both if we want to achieve an identical behaviour to the others.
-            StartCommand = Chr(205) & Chr(15)
-            StopCommand = Chr(205) & vbNullChar
+            StartCommand = Chr(XPadcontrol) & Chr(15)
+            StopCommand = Chr(XPadcontrol) & vbNullChar
             DeviceToStartStop = True
         Else
             'If we have an XPV7 without switch inputs then we
@@ -390,7 +390,7 @@ Public Class XPVn_Support
             StartDataFlow = Open_USB_Device(DeviceBaudRate)
 
             'If we have successfully connected then start sending data from the device.
-            If StartDataFlow = ("USB open.") Then
+            If StartDataFlow = USBisOpen Then
 
                 'When first connecting, purge the USB buffer and the read buffer.
                 Purge(2)
@@ -531,7 +531,7 @@ Public Class XPVn_Support
                 'Clear all data in the device buffer.
             Case 3
                 ' Indexes 1 to 64000 are cleared, and index 0 is left as it is.
-                For nextIndex As Integer = 1 To 64000
+                For nextIndex As Integer = 1 To samplemax
                     ClearCurrentSample(nextIndex)
                 Next
 
@@ -540,7 +540,7 @@ Public Class XPVn_Support
             Case 4
                 USB_Purge()
                 ReadBlock = ""
-                For nextIndex As Integer = 1 To 64000
+                For nextIndex As Integer = 1 To samplemax
                     ClearCurrentSample(nextIndex)
                 Next
 
@@ -1001,7 +1001,7 @@ Public Class XPVn_Support
         ' it is sent only while no test is running.
         SetSamplePeriod = IsXPV6Function()
         If Not SetSamplePeriod Then Exit Function
-        XPVn(&HCC, Period)
+        XPVn(XPadfreq, Period)
     End Function
 
     'This function requests the firmware version and the switch inputs states
