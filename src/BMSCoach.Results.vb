@@ -274,10 +274,9 @@ Partial Public Class BMSCoach
     End Sub
 
     Private Sub TextBoxSearch_TextChanged(sender As Object, e As EventArgs) Handles TextBoxSearch.TextChanged
-        Dim newsearch As String = TextBoxSearch.Text
         ' Before a squad is loaded, typing here is not forwarded.
         If SquadLoaded = True Then
-            MainForm.TextBoxSearchString.Text = newsearch
+            MainForm.TextBoxSearchString.Text = TextBoxSearch.Text
         End If
     End Sub
 

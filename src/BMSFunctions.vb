@@ -176,7 +176,7 @@ Module BMSFunctions
 
     ''' <summary>
     ''' Writes every setting to configfile. Nothing is written while loading or BMSclosing is set.
-    ''' Each AddToINI result lands in save and is not checked.
+    ''' No AddToINI result is checked.
     ''' </summary>
     Public Sub SaveSettings()
         If loading Or BMSclosing Then
@@ -184,49 +184,48 @@ Module BMSFunctions
         End If
 
         ReportStatus("Saving App Configuration: " & configfile)
-        Dim save As Integer
 
-        save = AddToINI("Sampling and Calibration", "samplerate", CStr(PublicStorage.SampleRate), configfile)
-        save = AddToINI("Sampling and Calibration", "forcecalfactor", CStr(forcecalfactor), configfile)
-        save = AddToINI("Sampling and Calibration", "dispcalfactor", CStr(dispcalfactor), configfile)
-        save = AddToINI("Sampling and Calibration", "loadcell1", CStr(loadcell1), configfile)
-        save = AddToINI("Sampling and Calibration", "loadcell2", CStr(loadcell2), configfile)
-        save = AddToINI("Sampling and Calibration", "loadcell3", CStr(loadcell3), configfile)
-        save = AddToINI("Sampling and Calibration", "loadcell4", CStr(loadcell4), configfile)
-        save = AddToINI("Sampling and Calibration", "forceoffset", CStr(forceoffset), configfile)
-        save = AddToINI("Sampling and Calibration", "forceoffset1", CStr(forceoffset1), configfile)
-        save = AddToINI("Sampling and Calibration", "forceoffset2", CStr(forceoffset2), configfile)
-        save = AddToINI("Sampling and Calibration", "forceoffset3", CStr(forceoffset3), configfile)
-        save = AddToINI("Sampling and Calibration", "forceoffset4", CStr(forceoffset4), configfile)
-        save = AddToINI("Sampling and Calibration", "displacementoffset", CStr(displacementoffset), configfile)
+        AddToINI("Sampling and Calibration", "samplerate", CStr(PublicStorage.SampleRate), configfile)
+        AddToINI("Sampling and Calibration", "forcecalfactor", CStr(forcecalfactor), configfile)
+        AddToINI("Sampling and Calibration", "dispcalfactor", CStr(dispcalfactor), configfile)
+        AddToINI("Sampling and Calibration", "loadcell1", CStr(loadcell1), configfile)
+        AddToINI("Sampling and Calibration", "loadcell2", CStr(loadcell2), configfile)
+        AddToINI("Sampling and Calibration", "loadcell3", CStr(loadcell3), configfile)
+        AddToINI("Sampling and Calibration", "loadcell4", CStr(loadcell4), configfile)
+        AddToINI("Sampling and Calibration", "forceoffset", CStr(forceoffset), configfile)
+        AddToINI("Sampling and Calibration", "forceoffset1", CStr(forceoffset1), configfile)
+        AddToINI("Sampling and Calibration", "forceoffset2", CStr(forceoffset2), configfile)
+        AddToINI("Sampling and Calibration", "forceoffset3", CStr(forceoffset3), configfile)
+        AddToINI("Sampling and Calibration", "forceoffset4", CStr(forceoffset4), configfile)
+        AddToINI("Sampling and Calibration", "displacementoffset", CStr(displacementoffset), configfile)
 
-        save = AddToINI("Files and Folders", "datafolder", datafolder, configfile)
-        save = AddToINI("Files and Folders", "AppDataFolder", AppDataFolder, configfile)
-        save = AddToINI("Files and Folders", "SquadFolder", SquadFolder, configfile)
-        save = AddToINI("Files and Folders", "MediaFolder", MediaFolder, configfile)
-        save = AddToINI("Files and Folders", "squadfilename", SquadFileName, configfile)
-        save = AddToINI("Files and Folders", "lastdatafile", lastdatafile, configfile)
+        AddToINI("Files and Folders", "datafolder", datafolder, configfile)
+        AddToINI("Files and Folders", "AppDataFolder", AppDataFolder, configfile)
+        AddToINI("Files and Folders", "SquadFolder", SquadFolder, configfile)
+        AddToINI("Files and Folders", "MediaFolder", MediaFolder, configfile)
+        AddToINI("Files and Folders", "squadfilename", SquadFileName, configfile)
+        AddToINI("Files and Folders", "lastdatafile", lastdatafile, configfile)
 
-        save = AddToINI("Data Analysis", "forcefiltercutoff", CStr(forcefiltercutoff), configfile)
-        save = AddToINI("Data Analysis", "dispfiltercutoff", CStr(dispfiltercutoff), configfile)
-        save = AddToINI("Data Analysis", "velocityfiltercutoff", CStr(velocityfiltercutoff), configfile)
-        save = AddToINI("Data Analysis", "accelfiltercutoff", CStr(accelfiltercutoff), configfile)
-        save = AddToINI("Data Analysis", "forcethreshold", CStr(forcethreshold), configfile)
+        AddToINI("Data Analysis", "forcefiltercutoff", CStr(forcefiltercutoff), configfile)
+        AddToINI("Data Analysis", "dispfiltercutoff", CStr(dispfiltercutoff), configfile)
+        AddToINI("Data Analysis", "velocityfiltercutoff", CStr(velocityfiltercutoff), configfile)
+        AddToINI("Data Analysis", "accelfiltercutoff", CStr(accelfiltercutoff), configfile)
+        AddToINI("Data Analysis", "forcethreshold", CStr(forcethreshold), configfile)
 
-        save = AddToINI("Options", "distanceunits", distanceunits, configfile)
-        save = AddToINI("Options", "speedunits", speedunits, configfile)
-        save = AddToINI("Options", "forceunits", forceunits, configfile)
-        save = AddToINI("Options", "targetsampletime", CStr(targetsampletime), configfile)
-        save = AddToINI("Options", "showfeedback", TextFromTrueFalse(showfeedback), configfile)
-        save = AddToINI("Options", "showbrakecontrol", TextFromTrueFalse(showbrakecontrol), configfile)
-        save = AddToINI("Options", "oversoundfile", oversoundfile, configfile)
-        save = AddToINI("Options", "undersoundfile", undersoundfile, configfile)
-        save = AddToINI("Options", "playsound", TextFromTrueFalse(BMSCoach.CheckBoxAudioFeedback.Checked), configfile)
-        save = AddToINI("Options", "targetscore", CStr(targetscore), configfile)
-        save = AddToINI("Options", "feedbackvariable", feedbackvariable, configfile)
-        save = AddToINI("Options", "intertrialdelay", CStr(intertrialdelay), configfile)
-        save = AddToINI("Options", "countindelay", CStr(countindelay), configfile)
-        save = AddToINI("Options", "language", language, configfile)
+        AddToINI("Options", "distanceunits", distanceunits, configfile)
+        AddToINI("Options", "speedunits", speedunits, configfile)
+        AddToINI("Options", "forceunits", forceunits, configfile)
+        AddToINI("Options", "targetsampletime", CStr(targetsampletime), configfile)
+        AddToINI("Options", "showfeedback", TextFromTrueFalse(showfeedback), configfile)
+        AddToINI("Options", "showbrakecontrol", TextFromTrueFalse(showbrakecontrol), configfile)
+        AddToINI("Options", "oversoundfile", oversoundfile, configfile)
+        AddToINI("Options", "undersoundfile", undersoundfile, configfile)
+        AddToINI("Options", "playsound", TextFromTrueFalse(BMSCoach.CheckBoxAudioFeedback.Checked), configfile)
+        AddToINI("Options", "targetscore", CStr(targetscore), configfile)
+        AddToINI("Options", "feedbackvariable", feedbackvariable, configfile)
+        AddToINI("Options", "intertrialdelay", CStr(intertrialdelay), configfile)
+        AddToINI("Options", "countindelay", CStr(countindelay), configfile)
+        AddToINI("Options", "language", language, configfile)
 
     End Sub
 
@@ -330,9 +329,7 @@ Module BMSFunctions
     ''' when they do not exist.
     ''' </summary>
     Public Function AddToINI(ByVal sSection As String, ByVal sKey As String, ByVal sValue As String, ByVal sIniFile As String) As Boolean
-        Dim lResult As Long
-        lResult = WritePrivateProfileString(sSection, sKey, sValue, sIniFile)
-        Return lResult <> 0
+        Return WritePrivateProfileString(sSection, sKey, sValue, sIniFile) <> 0
     End Function
 
     ''' <summary>
@@ -504,10 +501,9 @@ Module BMSFunctions
     ''' </summary>
     Sub Differentiate()
         Dim legs, legc, lege As Single
-        Dim acceli, accele, accelc As Single
+        Dim acceli As Single
         Dim k As Long
         Dim timem1 As Single
-        Dim filtering As Boolean
         Dim work() As Single
 
         ' The spare element at index SampleCount is needed because Smooth writes that index when
@@ -1038,7 +1034,6 @@ Module BMSFunctions
         Dim Board1 As Boolean
         Dim ulStat As MccDaq.ErrorInfo
         Dim UserAIMode As Integer
-        Dim z As Object
 
         Board1 = False
         MCCInterface = False
@@ -1052,15 +1047,11 @@ Module BMSFunctions
                 Catch ex As Exception
                     ReportStatus("Measurement Computing InstaCal Not installed - Note not required for XPV7 interface")
                     MCCInterface = False
-                    z = True
-                    If z Then
-                        SetupMCCBoard = False
-                        GoTo MCCexit
-                    End If
+                    SetupMCCBoard = False
+                    GoTo MCCexit
                 End Try
 
                 MCCInterface = True
-                z = False
                 'Create a new device for the next possible device location
                 Daqboard = New MccDaq.MccBoard(BoardNum)
                 ' Contains is used, so a board name with the X suffix also matches the shorter
@@ -1398,8 +1389,6 @@ MCCexit:
             Case 17
 
             Case 8
-                Dim XPV7CalFileExists = True
-
                 XPV7SerialNumber = SerialNumber.TrimEnd(" "c)
                 ReportStatus(vbCrLf & "XPV7 200 Hz interface serial number is: " & XPV7SerialNumber)
                 ReportStatus(vbCrLf & "Model: " & Trim(ModelNumber))
@@ -1768,7 +1757,6 @@ MCCexit:
         Dim xlApp As Object
         Dim xlBook As Object
         Dim xlSheet As Object
-        Dim val As Object
 
         xlApp = CreateObject("Excel.Application")
         Try
@@ -1776,9 +1764,8 @@ MCCexit:
             xlApp.Visible = False
             xlSheet = xlApp.Workbooks(1).Worksheets(1)
             xlSheet.Select()
-            val = xlSheet.Cells(1, 1).value
 
-            If val.Contains("ForceDecks") Then
+            If xlSheet.Cells(1, 1).value.Contains("ForceDecks") Then
                 ReportStatus("Confirm that " & filename & " is a ForceDecks raw data export file")
 
                 SubjectBodyMass = xlSheet.Cells(2, 2).value

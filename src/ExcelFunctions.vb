@@ -1,8 +1,5 @@
 Module ExcelFunctions
     Public Sub OpenSquadFile(fname As String)
-        Dim count As Integer
-        Dim m As String
-
         MainForm.OpenFileDialogSquad.InitialDirectory = SquadFileName
 
         MainForm.OpenFileDialogSquad.Filter = "Excel files (*.xl*)|*.xl*|All files (*.*)|*.*"
@@ -27,8 +24,7 @@ Module ExcelFunctions
             MainForm.LabelSquadFileName.Text = FileNameOnly(SquadFileName)
             ' Selects the first athlete so a subject is always chosen after loading.
             If MainForm.ListBoxSquad.Items.Count > 0 Then MainForm.ListBoxSquad.SelectedIndex = 0
-            count = 0
-            MainForm.LabelMessage.Text = Athlete(count + 1).PlayerID + " " + Athlete(count + 1).Firstname + " " + Athlete(count + 1).Surname
+            MainForm.LabelMessage.Text = Athlete(1).PlayerID + " " + Athlete(1).Firstname + " " + Athlete(1).Surname
             SquadLoaded = True
         End If
 
@@ -69,8 +65,7 @@ Module ExcelFunctions
         If MainForm.ButtonEditSquadFile.Text = "Edit Squad File" Then
             If InStr(SquadFileName, "\") = 0 And InStr(SquadFileName, "/") = 0 Then SquadFileName = SquadFolder + "\" + SquadFileName
 
-            Dim fname As String = SquadFileName
-            Process.Start(fname)
+            Process.Start(SquadFileName)
 
             MainForm.ButtonEditSquadFile.Text = "Refresh Squad List"
         Else
@@ -371,19 +366,15 @@ errorhandler:  ReportStatus("Error opening squad file: " + SquadFileName)
     End Function
 
     Public Sub ReadAthleteInfo(count As Integer)
-        Dim bm As Object, bh As Object
-
         ' Athlete(n) comes from sheet row n + 1, because row 1 holds the headings; list index i
         ' shows Athlete(i + 1).
         Athlete(count).PlayerID = xlSquadSheet.Cells(count + 1, 1).value
         Athlete(count).Firstname = xlSquadSheet.Cells(count + 1, 2).value
         Athlete(count).Surname = xlSquadSheet.Cells(count + 1, 3).value
-        bm = xlSquadSheet.Cells(count + 1, 4).value
         ' Val reads the leading number and gives 0 for text that does not start with one, e.g.
         ' "72.5kg" gives 72.5.
-        Athlete(count).Bodymass = Val(bm)
-        bh = xlSquadSheet.Cells(count + 1, 5).value
-        Athlete(count).BodyHeight = Val(bh)
+        Athlete(count).Bodymass = Val(xlSquadSheet.Cells(count + 1, 4).value)
+        Athlete(count).BodyHeight = Val(xlSquadSheet.Cells(count + 1, 5).value)
         Athlete(count).PictureFile = xlSquadSheet.Cells(count + 1, 6).value
 
         ' If there is no image file specified then default to this image

@@ -455,7 +455,7 @@ Partial Public Class MainForm
     Private Sub ConvertNewSamples()
         Dim last As Integer = Math.Min(CurIndex, samplemax)
         For i As Integer = convertedindex To last - 1
-            StoreSample(i, CSng(Channel1(i)), CSng(Channel2(i)), CSng(Channel3(i)), CSng(Channel4(i)), CSng(Channel5(i)))
+            StoreSample(i, Channel1(i), Channel2(i), Channel3(i), Channel4(i), Channel5(i))
         Next
         convertedindex = Math.Max(convertedindex, last)
         SampleCount = convertedindex
