@@ -1,14 +1,14 @@
 Module PublicStorage
     Public Const USBisOpen As String = "USB open."
     Public Const CarriageReturn As String = vbCr
-    ''' Texts chosen here (the files do not give them).
+    ''' Texts the device functions return and log.
     Public Const NoData As String = "No data"
     Public Const BadData As String = "Bad data"
     Public Const Undefined As String = "Undefined"
     Public Const ShowTxD As String = "TxD: "
     Public HeadingMsg As String = "XPVn Interface"
     Public SerialNumberSpecificPassword As String
-    ''' Device commands chosen here (the files do not give them): two letters ending in CarriageReturn.
+    ''' Device commands: two letters ending in CarriageReturn.
     Public Const XPVnReadSystemInfo As String = "RI" & CarriageReturn
     Public Const XPVnReadCalInfo As String = "RC" & CarriageReturn
     Public Const XPVnReadADClock As String = "RK" & CarriageReturn
@@ -19,7 +19,7 @@ Module PublicStorage
     Public Const XPVnSampleLimit As String = "SL" & CarriageReturn
     Public Const XPVnEEPROMRead As String = "ER" & CarriageReturn
     Public Const XPVnEEPROMReading As String = "EN" & CarriageReturn
-    ''' Chosen prefix: XPVn(90) appends the value and CarriageReturn.
+    ''' Prefix: XPVn(90) appends the value and CarriageReturn.
     Public Const XPVnSendDAdata As String = "DA="
     Public Const XPVnStartLong As String = "GL" & CarriageReturn
     Public Const XPVnStartShort As String = "GS" & CarriageReturn

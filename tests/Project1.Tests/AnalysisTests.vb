@@ -1,4 +1,4 @@
-''' <summary>Job: analysis (integrate, smooth, differentiate).</summary>
+''' <summary>Tests of the analysis (integrate, smooth, differentiate).</summary>
 Public Class AnalysisTests
 
     <Fact>

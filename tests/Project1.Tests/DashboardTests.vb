@@ -1,4 +1,4 @@
-''' <summary>Job: coaching dashboard (bars against a target, results grid).</summary>
+''' <summary>Tests of the coaching dashboard (bars against a target, results grid).</summary>
 Public Class DashboardTests
 
     ''' <summary>Shows the dashboard as the Options checkbox does, Reset, then a target and a measure picked.</summary>

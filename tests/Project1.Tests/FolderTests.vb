@@ -1,4 +1,4 @@
-''' <summary>Job: start-up finds its three folders by their marker files.</summary>
+''' <summary>Tests that start-up finds its three folders by their marker files.</summary>
 Public Class FolderTests
 
     <Fact>

@@ -1,4 +1,4 @@
-''' <summary>Job: graph actions on the displayed trial.</summary>
+''' <summary>Tests of the graph actions on the displayed trial.</summary>
 Public Class GraphActionsTests
 
     <Fact>

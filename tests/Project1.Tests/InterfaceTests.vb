@@ -1,7 +1,7 @@
 Imports System.Security.Cryptography
 Imports System.Text
 
-''' <summary>Job: interfaces, brake and the licence check (its refusal paths only).</summary>
+''' <summary>Tests of the interfaces, the brake and the licence check (its refusal paths only).</summary>
 Public Class InterfaceTests
 
     ''' <summary>A file in the format Encryption.vb reads, under a password of this test's own.</summary>

@@ -1,4 +1,4 @@
-''' <summary>Job: settings kept in the INI file (configfile).</summary>
+''' <summary>Tests of the settings kept in the INI file (configfile).</summary>
 Public Class SettingsTests
 
     <Fact>

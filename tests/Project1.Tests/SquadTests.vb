@@ -1,4 +1,4 @@
-''' <summary>Job: squad list, search and selection.</summary>
+''' <summary>Tests of the squad list, search and selection.</summary>
 Public Class SquadTests
 
     Private Shared Function MakeSquad() As String

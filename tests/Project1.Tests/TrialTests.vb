@@ -1,4 +1,4 @@
-''' <summary>Job: trial analysis from a force-plate export or a saved trial.</summary>
+''' <summary>Tests of the trial analysis from a force-plate export or a saved trial.</summary>
 Public Class TrialTests
 
     Friend Shared Function OpenExport(mass As Double, rate As Integer) As Cmj
