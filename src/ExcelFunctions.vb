@@ -296,7 +296,7 @@ Module ExcelFunctions
                 If Dir$(filenamesave) = "" Then
                     ReportStatus("Unable to find squad file: " + filenamesave)
 
-                    MsgBox("Please browse the folders to find the squad file (e.g. Squad.xls). They will be located in a folder called 'Ballistic Measurement System' under 'All Users' or 'Public' folder", 0 + 64, "Select squad file")
+                    MsgBox("Please browse the folders to find the squad file (e.g. Squad.xls). They will be located in a folder called 'Ballistic Measurement System' under 'All Users' or 'Public' folder", MsgBoxStyle.Information, "Select squad file")
                     ' Cancelling this dialog leaves SquadFileName empty, so the open below fails
                     ' and False is returned.
                     MainForm.OpenFileDialogSquad.ShowDialog()

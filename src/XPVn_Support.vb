@@ -2941,7 +2941,7 @@ Public Class XPVn_Support
 
             Case Is = 56
                 Open_USB_Device(DeviceBaudRate)
-                SendDataToXPVn("W" & ("*"c) & CarriageReturn)
+                SendDataToXPVn("W*" & CarriageReturn)
                 WaitFor_mS(20)
 
             Case Is = 57    ' Send cancel initiate command.
