@@ -1,5 +1,4 @@
 Partial Public Class BMSCoach
-    Inherits System.Windows.Forms.Form
 
     ''' <summary>
     ''' Sets the audio checkbox from audiotrue before the charts are styled, so the first update

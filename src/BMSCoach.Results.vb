@@ -1,5 +1,4 @@
 Partial Public Class BMSCoach
-    Inherits System.Windows.Forms.Form
 
     Public Sub PlotForce()
         ' Plots at least 10 samples, so with fewer recorded the axes still span index 9; the shared
